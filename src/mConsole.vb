@@ -1,0 +1,32 @@
+Imports System
+Imports System.CodeDom
+Imports System.Diagnostics
+Module mConsole
+
+    Public Function RunExeAndWait(sProgFull As String, sArg As String,
+                sWorkDir As String, bGetStdOut As Boolean, bGetStdErr As Boolean,
+                Optional ByRef sOut As String = "", Optional ByRef sErr As String = "") As Boolean
+        Dim Prog As New Process
+        Prog.StartInfo.FileName = sProgFull
+        Prog.StartInfo.Arguments = sArg
+        Prog.StartInfo.WorkingDirectory = sWorkDir
+        ' Redirecting standard output or error requires UseShellExecute to be False.
+        Prog.StartInfo.UseShellExecute = False
+        Prog.StartInfo.RedirectStandardOutput = bGetStdOut
+        Prog.StartInfo.RedirectStandardError = bGetStdErr
+        Prog.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
+        Prog.StartInfo.CreateNoWindow = True
+        Prog.Start()
+        ' Read the redirected output before WaitForExit, so the child cannot block on a full pipe
+        ' while we wait for it.
+        If bGetStdOut = True Then
+            sOut = Prog.StandardOutput.ReadToEnd
+        End If
+        If bGetStdErr = True Then
+            sErr = Prog.StandardError.ReadToEnd
+        End If
+        Prog.WaitForExit()
+        ' Always True; a failed Start throws to the caller instead of returning False.
+        RunExeAndWait = True
+    End Function
+End Module
