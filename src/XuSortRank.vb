@@ -360,4 +360,229 @@ Partial Module XuSortRank
 
         Split4QSort2D = First
     End Function
+    ''' <summary>
+    ''' Same steps as Split4QSort5A, with two companion arrays.
+    ''' </summary>
+    Private Function Split4QSort3A(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByVal LowerInd As Integer, ByVal UpperInd As Integer) As Integer
+        Dim temp_swap2 As Object, temp_swap3 As Object
+        Dim First As Integer, Lst As Integer, Mid As Integer
+        Dim PivotVal As Object
+
+        First = LowerInd
+        Lst = UpperInd
+
+        Mid = CInt((First + Lst) / 2)
+        Dim PivotInd As Integer
+        If Array1(First) >= Array1(Lst) And Array1(Lst) >= Array1(Mid) Then
+            PivotInd = Lst
+        ElseIf Array1(First) >= Array1(Mid) And Array1(Mid) >= Array1(Lst) Then
+            PivotInd = Mid
+        Else
+            PivotInd = First
+        End If
+        PivotVal = Array1(PivotInd)
+
+        Array1(PivotInd) = Array1(First)
+        temp_swap2 = Array2(PivotInd)
+        Array2(PivotInd) = Array2(First)
+        temp_swap3 = Array3(PivotInd)
+        Array3(PivotInd) = Array3(First)
+
+        Do Until First = Lst
+            Do While First < Lst And Array1(Lst) >= PivotVal
+                Lst = Lst - 1
+            Loop
+            If First < Lst Then
+                Array1(First) = Array1(Lst)
+                Array2(First) = Array2(Lst)
+                Array3(First) = Array3(Lst)
+
+                First = First + 1
+                Do While First < Lst And Array1(First) <= PivotVal
+                    First = First + 1
+                Loop
+                If First < Lst Then
+                    Array1(Lst) = Array1(First)
+                    Array2(Lst) = Array2(First)
+                    Array3(Lst) = Array3(First)
+
+                    Lst = Lst - 1
+                End If
+            End If
+        Loop
+
+        Array1(First) = PivotVal
+        Array2(First) = temp_swap2
+        Array3(First) = temp_swap3
+
+        Return First
+    End Function
+    ''' <summary>
+    ''' Same steps as Split4QSort5A, with three companion arrays.
+    ''' </summary>
+    Private Function Split4QSort4A(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByRef Array4 As Object, ByVal LowerInd As Integer, ByVal UpperInd As Integer) As Integer
+        Dim temp_swap2 As Object, temp_swap3 As Object, temp_swap4 As Object
+        Dim First As Integer, Lst As Integer, Mid As Integer
+        Dim PivotVal As Object
+
+        First = LowerInd
+        Lst = UpperInd
+
+        Mid = CInt((First + Lst) / 2)
+        Dim PivotInd As Integer
+        If Array1(First) >= Array1(Lst) And Array1(Lst) >= Array1(Mid) Then
+            PivotInd = Lst
+        ElseIf Array1(First) >= Array1(Mid) And Array1(Mid) >= Array1(Lst) Then
+            PivotInd = Mid
+        Else
+            PivotInd = First
+        End If
+        PivotVal = Array1(PivotInd)
+
+        Array1(PivotInd) = Array1(First)
+        temp_swap2 = Array2(PivotInd)
+        Array2(PivotInd) = Array2(First)
+        temp_swap3 = Array3(PivotInd)
+        Array3(PivotInd) = Array3(First)
+        temp_swap4 = Array4(PivotInd)
+        Array4(PivotInd) = Array4(First)
+
+        Do Until First = Lst
+            Do While First < Lst And Array1(Lst) >= PivotVal
+                Lst = Lst - 1
+            Loop
+            If First < Lst Then
+                Array1(First) = Array1(Lst)
+                Array2(First) = Array2(Lst)
+                Array3(First) = Array3(Lst)
+                Array4(First) = Array4(Lst)
+
+                First = First + 1
+                Do While First < Lst And Array1(First) <= PivotVal
+                    First = First + 1
+                Loop
+                If First < Lst Then
+                    Array1(Lst) = Array1(First)
+                    Array2(Lst) = Array2(First)
+                    Array3(Lst) = Array3(First)
+                    Array4(Lst) = Array4(First)
+
+                    Lst = Lst - 1
+                End If
+            End If
+        Loop
+
+        Array1(First) = PivotVal
+        Array2(First) = temp_swap2
+        Array3(First) = temp_swap3
+        Array4(First) = temp_swap4
+
+        Return First
+    End Function
+    ''' <summary>
+    ''' Sorts Array1 ascending from LowerInd to UpperInd, and moves the rows of Array2 and Array3
+    ''' with it. Equal keys keep no particular order.
+    ''' </summary>
+    Public Sub QuickSort3ArrayA(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByVal LowerInd As Integer, ByVal UpperInd As Integer)
+        Dim MidInd As Integer
+        ' The smaller part is sorted by recursion and the larger one by the loop, so the depth
+        ' stays below log2 of the count even on sorted input.
+        Do While LowerInd < UpperInd
+            MidInd = Split4QSort3A(Array1, Array2, Array3, LowerInd, UpperInd)
+            If MidInd - LowerInd < UpperInd - MidInd Then
+                QuickSort3ArrayA(Array1, Array2, Array3, LowerInd, MidInd - 1)
+                LowerInd = MidInd + 1
+            Else
+                QuickSort3ArrayA(Array1, Array2, Array3, MidInd + 1, UpperInd)
+                UpperInd = MidInd - 1
+            End If
+        Loop
+    End Sub
+    ''' <summary>
+    ''' As QuickSort3ArrayA, with three companion arrays.
+    ''' </summary>
+    Public Sub QuickSort4ArrayA(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByRef Array4 As Object, ByVal LowerInd As Integer, ByVal UpperInd As Integer)
+        Dim MidInd As Integer
+        Do While LowerInd < UpperInd
+            MidInd = Split4QSort4A(Array1, Array2, Array3, Array4, LowerInd, UpperInd)
+            If MidInd - LowerInd < UpperInd - MidInd Then
+                QuickSort4ArrayA(Array1, Array2, Array3, Array4, LowerInd, MidInd - 1)
+                LowerInd = MidInd + 1
+            Else
+                QuickSort4ArrayA(Array1, Array2, Array3, Array4, MidInd + 1, UpperInd)
+                UpperInd = MidInd - 1
+            End If
+        Loop
+    End Sub
+    ''' <summary>
+    ''' As QuickSort3ArrayA, with four companion arrays.
+    ''' </summary>
+    Public Sub QuickSort5ArrayA(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByRef Array4 As Object, ByRef Array5 As Object, ByVal LowerInd As Integer, ByVal UpperInd As Integer)
+        Dim MidInd As Integer
+        Do While LowerInd < UpperInd
+            MidInd = Split4QSort5A(Array1, Array2, Array3, Array4, Array5, LowerInd, UpperInd)
+            If MidInd - LowerInd < UpperInd - MidInd Then
+                QuickSort5ArrayA(Array1, Array2, Array3, Array4, Array5, LowerInd, MidInd - 1)
+                LowerInd = MidInd + 1
+            Else
+                QuickSort5ArrayA(Array1, Array2, Array3, Array4, Array5, MidInd + 1, UpperInd)
+                UpperInd = MidInd - 1
+            End If
+        Loop
+    End Sub
+    ''' <summary>
+    ''' As QuickSort3ArrayA, with five companion arrays.
+    ''' </summary>
+    Public Sub QuickSort6ArrayA(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByRef Array4 As Object, ByRef Array5 As Object, ByRef Array6 As Object, ByVal LowerInd As Integer, ByVal UpperInd As Integer)
+        Dim MidInd As Integer
+        Do While LowerInd < UpperInd
+            MidInd = Split4QSort6A(Array1, Array2, Array3, Array4, Array5, Array6, LowerInd, UpperInd)
+            If MidInd - LowerInd < UpperInd - MidInd Then
+                QuickSort6ArrayA(Array1, Array2, Array3, Array4, Array5, Array6, LowerInd, MidInd - 1)
+                LowerInd = MidInd + 1
+            Else
+                QuickSort6ArrayA(Array1, Array2, Array3, Array4, Array5, Array6, MidInd + 1, UpperInd)
+                UpperInd = MidInd - 1
+            End If
+        Loop
+    End Sub
+    ''' <summary>
+    ''' Sorts Array1 ascending from LowerInd to UpperInd by bubble sort and moves the rows of the
+    ''' other arrays with it. Only neighbours out of order are swapped, so equal keys keep their
+    ''' order.
+    ''' </summary>
+    Private Sub BubbleSortRows(ByVal LowerInd As Integer, ByVal UpperInd As Integer, ByVal Array1 As Object, ByVal ParamArray Others() As Object)
+        Dim i, j As Integer
+        Dim bSwapped As Boolean
+        For i = UpperInd To LowerInd + 1 Step -1
+            bSwapped = False
+            For j = LowerInd To i - 1
+                If Array1(j) > Array1(j + 1) Then
+                    SwapWithNext(Array1, j)
+                    For Each Other As Object In Others
+                        SwapWithNext(Other, j)
+                    Next
+                    bSwapped = True
+                End If
+            Next j
+            If Not bSwapped Then Exit For
+        Next i
+    End Sub
+    Private Sub SwapWithNext(ByVal InArray As Object, ByVal j As Integer)
+        Dim temp_swap As Object = InArray(j)
+        InArray(j) = InArray(j + 1)
+        InArray(j + 1) = temp_swap
+    End Sub
+    Public Sub BubbleSort2ArrayA(ByRef Array1 As Object, ByRef Array2 As Object, ByVal LowerInd As Integer, ByVal UpperInd As Integer)
+        BubbleSortRows(LowerInd, UpperInd, Array1, Array2)
+    End Sub
+    Public Sub BubbleSort3ArrayA(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByVal LowerInd As Integer, ByVal UpperInd As Integer)
+        BubbleSortRows(LowerInd, UpperInd, Array1, Array2, Array3)
+    End Sub
+    Public Sub BubbleSort4ArrayA(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByRef Array4 As Object, ByVal LowerInd As Integer, ByVal UpperInd As Integer)
+        BubbleSortRows(LowerInd, UpperInd, Array1, Array2, Array3, Array4)
+    End Sub
+    Public Sub BubbleSort5ArrayA(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByRef Array4 As Object, ByRef Array5 As Object, ByVal LowerInd As Integer, ByVal UpperInd As Integer)
+        BubbleSortRows(LowerInd, UpperInd, Array1, Array2, Array3, Array4, Array5)
+    End Sub
 End Module

@@ -1,0 +1,5 @@
+Module mWinAPI
+    Public Sub CopyPaste()
+        Throw New NotImplementedException("SKELETON")
+    End Sub
+End Module
