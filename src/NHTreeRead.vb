@@ -24,7 +24,9 @@ Module NHTreeRead
     ''' </summary>
     Private Sub ReadNode(ByVal sTree As String, ByRef Pos As Integer, ByVal Node As MyNode, ByVal bInnerLabelAsCaption As Boolean, ByVal Tips As List(Of String))
         Dim sLabel As String
-        ReadLabel(sTree, Pos)
+        Do While Pos < sTree.Length AndAlso sTree(Pos) = " "
+            Pos = Pos + 1
+        Loop
         If Pos < sTree.Length AndAlso sTree(Pos) = "(" Then
             Do
                 ' Steps over the "(" before the first child and the "," before each next one.

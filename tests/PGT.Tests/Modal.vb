@@ -3,7 +3,7 @@ Imports System.Reflection
 ''' <summary>
 ''' Answers, in turn, the modal windows that a job opens: message boxes, input boxes, file dialogs
 ''' and the program's own dialogs. A timer on the test's thread hands the topmost modal window to
-''' the next answer; a window left with no answer is closed and recorded, so a test fails rather
+''' the next answer once, until it shows again or stays open with no result; a window left with no answer is closed and recorded, so a test fails rather
 ''' than hangs.
 ''' </summary>
 Friend Class Modal
@@ -24,7 +24,7 @@ Friend Class Modal
     End Sub
 
     Private Sub Tick(sender As Object, e As EventArgs)
-        Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.Modal AndAlso Not mBusy.Contains(x))
+        Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.Modal AndAlso x.DialogResult = DialogResult.None AndAlso Not mBusy.Contains(x))
         If f Is Nothing Then Return
         mBusy.Add(f)
         Seen.Add(Describe(f))
@@ -86,7 +86,7 @@ Friend Class Modal
     ''' </summary>
     Public Shared Function Pick(path As String) As Action(Of Form)
         Return Sub(f)
-                   Controls(f).OfType(Of ComboBox).First().Text = path
+                   Controls(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
                    Controls(f).OfType(Of Button).First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
                End Sub
     End Function
