@@ -30,7 +30,9 @@ Module mPGT
         Try
             ' Escaping keeps spaces, commas or "&" in the city name inside the q parameter. With
             ' limit=1, only the best match is returned.
-            Dim url As String = $"https://nominatim.openstreetmap.org/search?q={Uri.EscapeDataString(cityName)}&format=json&limit=1"
+            ' PGT_NOMINATIM_URL, e.g. http://127.0.0.1:8089, points the lookup at another server
+            ' with the same API; the public host stays the default.
+            Dim url As String = $"{If(Environment.GetEnvironmentVariable("PGT_NOMINATIM_URL"), "https://nominatim.openstreetmap.org")}/search?q={Uri.EscapeDataString(cityName)}&format=json&limit=1"
 
             Using client As New HttpClient()
                 ' Nominatim's usage policy asks clients to identify themselves with a User-Agent.

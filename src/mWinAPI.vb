@@ -1,5 +1,26 @@
 Module mWinAPI
+    ''' <summary>
+    ''' Geophylogeny > Screen capture: puts an image of the active PGT window (menu, map and status
+    ''' bar as shown) on the clipboard, ready to paste into another program, like Alt+PrintScreen.
+    ''' </summary>
     Public Sub CopyPaste()
-        Throw New NotImplementedException("SKELETON")
+        ' The menu click leaves the main window active; without focus the last opened form is taken.
+        Dim f As Form = If(Form.ActiveForm, Application.OpenForms(Application.OpenForms.Count - 1))
+        ' Mono's DrawToBitmap paints only the form's background, so the window is copied from the
+        ' screen, as far as it lies on it, after a repaint that clears what the closed menu left.
+        Dim r As Rectangle = Rectangle.Intersect(f.RectangleToScreen(f.ClientRectangle), Screen.FromControl(f).Bounds)
+        Dim bmp As New Bitmap(r.Width, r.Height)
+        f.Refresh()
+        Using g As Graphics = Graphics.FromImage(bmp)
+            g.CopyFromScreen(r.Location, Point.Empty, r.Size)
+        End Using
+        Dim png As New IO.MemoryStream
+        bmp.Save(png, Imaging.ImageFormat.Png)
+        Dim d As New DataObject
+        d.SetImage(bmp)
+        ' Office programs and browsers also read "PNG". Mono's X11 clipboard carries no Bitmap, so
+        ' there this is the copy that can be read back.
+        d.SetData("PNG", png)
+        Clipboard.SetDataObject(d, True)
     End Sub
 End Module

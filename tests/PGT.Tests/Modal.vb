@@ -3,14 +3,14 @@ Imports System.Reflection
 ''' <summary>
 ''' Answers, in turn, the modal windows that a job opens: message boxes, input boxes, file dialogs
 ''' and the program's own dialogs. A timer on the test's thread hands the topmost modal window to
-''' the next answer once, until it shows again or stays open with no result; a window left with no answer is closed and recorded, so a test fails rather
+''' the next answer, once for each showing; a window left with no answer is closed and recorded, so a test fails rather
 ''' than hangs.
 ''' </summary>
 Friend Class Modal
     Implements IDisposable
 
     Private ReadOnly mAnswers As Queue(Of Action(Of Form))
-    Private ReadOnly mBusy As New HashSet(Of Form)
+    Private ReadOnly mAnswered As New HashSet(Of Form)
     Private ReadOnly mTimer As New Timer With {.Interval = 50}
     ''' <summary>
     ''' Each window answered, as "title: text".
@@ -24,20 +24,27 @@ Friend Class Modal
     End Sub
 
     Private Sub Tick(sender As Object, e As EventArgs)
-        Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.Modal AndAlso x.DialogResult = DialogResult.None AndAlso Not mBusy.Contains(x))
+        Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.Modal AndAlso Not mAnswered.Contains(x))
         If f Is Nothing Then Return
-        mBusy.Add(f)
+        mAnswered.Add(f)
+        AddHandler f.VisibleChanged, AddressOf Hidden
         Seen.Add(Describe(f))
-        Try
-            If mAnswers.Count > 0 Then
-                mAnswers.Dequeue()(f)
-            Else
-                Seen.Add("UNANSWERED")
-                f.Close()
-            End If
-        Finally
-            mBusy.Remove(f)
-        End Try
+        If mAnswers.Count > 0 Then
+            mAnswers.Dequeue()(f)
+        Else
+            Seen.Add("UNANSWERED")
+            f.Close()
+        End If
+        ' A window that stays open with no result, such as a dialog whose check failed, is answered
+        ' again.
+        If f.DialogResult = DialogResult.None Then Hidden(f, e)
+    End Sub
+
+    Private Sub Hidden(sender As Object, e As EventArgs)
+        Dim f As Form = DirectCast(sender, Form)
+        If f.Visible AndAlso f.DialogResult <> DialogResult.None Then Return
+        RemoveHandler f.VisibleChanged, AddressOf Hidden
+        mAnswered.Remove(f)
     End Sub
 
     Private Shared Function Describe(f As Form) As String
