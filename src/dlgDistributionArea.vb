@@ -112,7 +112,7 @@ Public Class dlgDistributionArea
         rbConvexHull.Checked = True
     End Sub
 
-    Private Sub btnHelpExtraCol_Click(sender As Object, e As EventArgs)
+    Private Sub btnHelpExtraCol_Click(sender As Object, e As EventArgs) Handles btnHelpExtraCol.Click
         MsgBox("Specified columns, e.g., if columns 2, 3, 5, 6 contains taxon name, latitude, longitude and group ID, then enter 2,3, 5, 6 in the text box", vbInformation)
     End Sub
 

@@ -862,6 +862,7 @@ Public Class frmPGT
             Next
         End If
 
+        If sData <> "" Then System.IO.File.WriteAllText(sData, sb.ToString)
         'Display results
         frmDisplay.ShowText(sb.ToString)
         sb.Clear()
@@ -1093,6 +1094,7 @@ Public Class frmPGT
             Next
         End If
 
+        If sData <> "" Then System.IO.File.WriteAllText(sData, sb.ToString)
         'Display results
         frmDisplay.ShowText(sb.ToString)
         sb.Clear()

@@ -176,6 +176,14 @@ Namespace GMap.NET.WindowsForms
             If mProvider IsNot Nothing Then g.DrawString(mProvider.Name, Font, Brushes.DimGray, 4, Height - Font.Height - 4)
         End Sub
 
+        ''' <summary>
+        ''' The map takes the focus when the mouse comes over it, so the wheel and the keys reach it.
+        ''' </summary>
+        Protected Overrides Sub OnMouseEnter(e As EventArgs)
+            Focus()
+            MyBase.OnMouseEnter(e)
+        End Sub
+
         Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
             Focus()
             If CanDragMap AndAlso e.Button = DragButton Then mDragStart = e.Location

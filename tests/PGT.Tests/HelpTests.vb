@@ -15,8 +15,7 @@ Public Class HelpTests
             f.mnuHelpUserManual.PerformClick()
             Dim h As frmHelp = Application.OpenForms.OfType(Of frmHelp).Single()
             Try
-                ' The two sample tree files come from the tree-format work and are left out here.
-                Dim topics As TreeNode() = AllNodes(h.TreeView1.Nodes).Where(Function(n) Not n.Name.StartsWith("r3")).ToArray()
+                Dim topics As TreeNode() = AllNodes(h.TreeView1.Nodes).ToArray()
                 Dim texts As New List(Of String), images As New List(Of Image)
                 For Each n As TreeNode In topics
                     h.TreeView1.SelectedNode = n
@@ -24,8 +23,8 @@ Public Class HelpTests
                     Assert.Equal(0, h.Controls.GetChildIndex(front))
                     If front Is h.txtHelp Then texts.Add(h.txtHelp.Text) Else images.Add(h.PictureBox1.Image)
                 Next
-                ' Each topic opens its own file: 21 texts and 5 figures, all different.
-                Assert.Equal(21, texts.Where(Function(s) s.Trim <> "").Distinct().Count())
+                ' Each topic opens its own file: 23 texts and 5 figures, all different.
+                Assert.Equal(23, texts.Where(Function(s) s.Trim <> "").Distinct().Count())
                 Assert.Equal(5, images.Where(Function(i) i IsNot Nothing).Distinct().Count())
             Finally
                 h.Close()

@@ -3,8 +3,8 @@ Imports System.Reflection
 ''' <summary>
 ''' Answers, in turn, the modal windows that a job opens: message boxes, input boxes, file dialogs
 ''' and the program's own dialogs. A timer on the test's thread hands the topmost modal window to
-''' the next answer, once for each showing; a window left with no answer is closed and recorded, so a test fails rather
-''' than hangs.
+''' the next answer, once for each showing; a window left with no answer is closed and recorded,
+''' so a test fails rather than hangs.
 ''' </summary>
 Friend Class Modal
     Implements IDisposable
@@ -29,15 +29,18 @@ Friend Class Modal
         mAnswered.Add(f)
         AddHandler f.VisibleChanged, AddressOf Hidden
         Seen.Add(Describe(f))
-        If mAnswers.Count > 0 Then
-            mAnswers.Dequeue()(f)
-        Else
-            Seen.Add("UNANSWERED")
-            f.Close()
-        End If
-        ' A window that stays open with no result, such as a dialog whose check failed, is answered
-        ' again.
-        If f.DialogResult = DialogResult.None Then Hidden(f, e)
+        Dim Answer As Action(Of Form) = If(mAnswers.Count > 0, mAnswers.Dequeue(), Sub(x)
+                                                                                       Seen.Add("UNANSWERED")
+                                                                                       x.Close()
+                                                                                   End Sub)
+        ' The answer runs from the message loop rather than inside the tick, because Mono fires
+        ' no timer while its tick runs and an answer may open another modal window.
+        f.BeginInvoke(Sub()
+                          Answer(f)
+                          ' A window that stays open with no result, such as a dialog whose check
+                          ' failed, is answered again.
+                          If f.DialogResult = DialogResult.None Then Hidden(f, EventArgs.Empty)
+                      End Sub)
     End Sub
 
     Private Sub Hidden(sender As Object, e As EventArgs)
