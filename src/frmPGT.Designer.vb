@@ -477,7 +477,7 @@ Partial Class frmPGT
         Me.TrackBar1.Dock = System.Windows.Forms.DockStyle.Right
         Me.TrackBar1.Location = New System.Drawing.Point(1235, 24)
         Me.TrackBar1.Margin = New System.Windows.Forms.Padding(4, 3, 4, 3)
-        Me.TrackBar1.Maximum = 180
+        Me.TrackBar1.Maximum = 200
         Me.TrackBar1.Minimum = 1
         Me.TrackBar1.Name = "TrackBar1"
         Me.TrackBar1.Orientation = System.Windows.Forms.Orientation.Vertical

@@ -138,6 +138,9 @@ Public Class TreeMapTests
             Raise(map, "MouseWheel", New MouseEventArgs(MouseButtons.None, 0, 10, 10, 120))
             Assert.Equal(9, map.Zoom)
             Assert.Equal(90, f.TrackBar1.Value)
+            ' The wheel stops at MaxZoom 20, which the track bar reaches.
+            Raise(map, "MouseWheel", New MouseEventArgs(MouseButtons.None, 0, 10, 10, 120 * 12))
+            Assert.Equal(200, f.TrackBar1.Value)
         End Using
     End Sub
 
