@@ -13,7 +13,7 @@ Public Class TreeMapTests
         Return f.Controls.OfType(Of GMapControl).Single()
     End Function
 
-    Private Shared Function TempFile(sText As String, Optional sExt As String = ".pgt") As String
+    Friend Shared Function TempFile(sText As String, Optional sExt As String = ".pgt") As String
         Dim sFile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & sExt)
         File.WriteAllText(sFile, sText)
         Return sFile

@@ -4,14 +4,8 @@ Imports GMap.NET.WindowsForms
 Public Class TwoFileTests
     Private Const BareSampleTree As String = "(((Sp_A:0.10,Sp_B:0.20):0.05,Sp_C:0.30):0.10,(Sp_D:0.20,Sp_E:0.10):0.15);"
 
-    Private Shared Function TempFile(sText As String, sExt As String) As String
-        Dim sFile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & sExt)
-        File.WriteAllText(sFile, sText)
-        Return sFile
-    End Function
-
     Private Shared Function GeoFile() As String
-        Return TempFile("Sp_A 10 20" & vbLf & "Sp_B 12 22" & vbLf & "Sp_C 14 24" & vbLf & "Sp_D 16 26" & vbLf & "Sp_E 18 28" & vbLf, ".txt")
+        Return TreeMapTests.TempFile("Sp_A 10 20" & vbLf & "Sp_B 12 22" & vbLf & "Sp_C 14 24" & vbLf & "Sp_D 16 26" & vbLf & "Sp_E 18 28" & vbLf, ".txt")
     End Function
 
     Private Shared Function FillOpen2(sTree As String, sGeo As String, bTick As Boolean) As Action(Of Form)
@@ -44,7 +38,7 @@ Public Class TwoFileTests
 
     <Fact>
     Public Sub HelpTestShowsCollapsedTree()
-        Dim sFile As String = TempFile("((A:0.1,B:0.2)0.9:0.0001,(C:0.3,D:0.1)0.8:0.5);" & vbLf, ".dnd")
+        Dim sFile As String = TreeMapTests.TempFile("((A:0.1,B:0.2)0.9:0.0001,(C:0.3,D:0.1)0.8:0.5);" & vbLf, ".dnd")
         Dim sShown As String = ""
         Using f As New frmPGT, m As New Modal(Modal.Pick(sFile), Modal.Click("Yes"), Modal.Type("0.001"),
                                               Modal.Fill(Of frmTest)(Sub(t)
@@ -91,7 +85,7 @@ Public Class TwoFileTests
         Assert.Null(TreeNoFrillOf("((A,B)),C);", ProgramName, bInnerNames, sErr))
         Assert.Contains("Unbalanced", sErr)
         ' Through the menu the error is shown and nothing is drawn.
-        Using f As New frmPGT, m As New Modal(FillOpen2(TempFile("((A,B),C;", ".tre"), GeoFile(), True), Modal.Click("OK"))
+        Using f As New frmPGT, m As New Modal(FillOpen2(TreeMapTests.TempFile("((A,B),C;", ".tre"), GeoFile(), True), Modal.Click("OK"))
             f.Show()
             f.mnuFileOpen2.PerformClick()
             Assert.Contains("Error in Tree:" & Environment.NewLine & "Unbalanced", m.Seen.Last())
