@@ -814,6 +814,7 @@ Public Class frmPGT
                 Else
                     Call ComputeAreaForOneGroup(i, PtsByGroup, GroupStartInd_CC, GroupInd_CC, sTaxon,
                                             LastTaxonInGroup, GroupN, bytMethod012, GroupArea, SD_GroupArea, Nothing, 50)
+                    mPlotTree.PlotPolygon(PtsByGroup, myMap, 1)
                 End If
 
                 PtsByGroup.Clear()

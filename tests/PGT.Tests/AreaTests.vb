@@ -65,9 +65,9 @@ Public Class AreaTests
             Dim sText As String = Report(sIn & ".out")
             Assert.Matches("T1_0 +T1_4 +5 +12363\.9978", sText)
             Assert.Matches("T2_0 +T2_4 +5 +24726\.1118", sText)
-            ' The first group's hull is drawn: its 4 corners, without the centre.
-            Dim Hull As GMapPolygon = f.Controls.OfType(Of GMapControl).Single().Overlays.Single(Function(o) o.Id = "polygons").Polygons.Single()
-            Assert.Equal(Square.Take(4).OrderBy(Function(p) p.Lat * 10 + p.Lng), Hull.Points.OrderBy(Function(p) p.Lat * 10 + p.Lng))
+            ' Each group's hull is drawn, the last one's too: its 4 corners, without the centre.
+            Dim Hulls = f.Controls.OfType(Of GMapControl).Single().Overlays.Where(Function(o) o.Id = "polygons").Select(Function(o) o.Polygons.Single())
+            Assert.Equal({Square, Diamond}.Select(Function(g) g.Take(4).OrderBy(Function(p) p.Lat * 10 + p.Lng)), Hulls.Select(Function(h) h.Points.OrderBy(Function(p) p.Lat * 10 + p.Lng)))
         End Using
     End Sub
 

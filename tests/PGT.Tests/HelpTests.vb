@@ -43,22 +43,36 @@ Public Class HelpTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' After File > Print's preview has been closed (which leaves Mono's hidden forms open), the
+    ''' capture, chosen from the opened menu, copies the main window without the menu.
+    ''' </summary>
     <Fact>
     Public Sub ScreenCaptureCopiesTheWindowWithTheMap()
-        Using f As New frmPGT With {.Size = New Size(400, 300)}, m As New Modal()
+        ' The preview is closed once it has drawn its page.
+        Dim ClosePreview As Action(Of Form) = Sub(d)
+                                                  Modal.PumpUntil(Function() False, 1)
+                                                  d.Close()
+                                              End Sub
+        Using f As New frmPGT With {.Size = New Size(400, 300)}, m As New Modal(ClosePreview)
             f.Show()
             Dim map As GMapControl = f.Controls.OfType(Of GMapControl).Single()
+            f.mnuFilePrint.PerformClick()
             ' A user clicks only once the window is on the screen.
             Modal.PumpUntil(Function() False, 1)
             Clipboard.Clear()
+            f.mnuGeophylogeny.ShowDropDown()
+            Modal.PumpUntil(Function() False, 1)
+            Dim menu As Rectangle = f.RectangleToClient(f.mnuGeophylogeny.DropDown.Bounds)
             f.mnuGeoScreenCapture.PerformClick()
             ' Mono's clipboard hands back no Bitmap, so the PNG copy is read.
             Dim img As New Bitmap(CType(Clipboard.GetData("PNG"), Stream))
-            Assert.Empty(m.Seen)
+            Assert.Single(m.Seen)
             Assert.Equal(f.ClientSize, img.Size)
-            ' The map's middle, in the window's image, shows the map's background.
+            ' The map's middle, and the map where the menu was, show the map's background.
             Dim mid As Point = f.PointToClient(map.PointToScreen(New Point(map.Width \ 2, map.Height \ 2)))
             Assert.Equal(map.BackColor.ToArgb, img.GetPixel(mid.X, mid.Y).ToArgb)
+            Assert.Equal(map.BackColor.ToArgb, img.GetPixel(menu.Left + 5, menu.Bottom - 5).ToArgb)
         End Using
     End Sub
 
