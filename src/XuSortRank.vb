@@ -361,17 +361,12 @@ Partial Module XuSortRank
         Split4QSort2D = First
     End Function
     ''' <summary>
-    ''' Same steps as Split4QSort5A, with two companion arrays.
+    ''' Same steps as Split4QSort5A for Arrays(0), with the rows of the other arrays moved with it.
     ''' </summary>
-    Private Function Split4QSort3A(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByVal LowerInd As Integer, ByVal UpperInd As Integer) As Integer
-        Dim temp_swap2 As Object, temp_swap3 As Object
-        Dim First As Integer, Lst As Integer, Mid As Integer
-        Dim PivotVal As Object
-
-        First = LowerInd
-        Lst = UpperInd
-
-        Mid = CInt((First + Lst) / 2)
+    Private Function Split4QSortRows(ByVal LowerInd As Integer, ByVal UpperInd As Integer, ByVal ParamArray Arrays() As Object) As Integer
+        Dim Array1 As Object = Arrays(0)
+        Dim First As Integer = LowerInd, Lst As Integer = UpperInd
+        Dim Mid As Integer = CInt((First + Lst) / 2)
         Dim PivotInd As Integer
         If Array1(First) >= Array1(Lst) And Array1(Lst) >= Array1(Mid) Then
             PivotInd = Lst
@@ -380,142 +375,67 @@ Partial Module XuSortRank
         Else
             PivotInd = First
         End If
-        PivotVal = Array1(PivotInd)
-
-        Array1(PivotInd) = Array1(First)
-        temp_swap2 = Array2(PivotInd)
-        Array2(PivotInd) = Array2(First)
-        temp_swap3 = Array3(PivotInd)
-        Array3(PivotInd) = Array3(First)
-
-        Do Until First = Lst
-            Do While First < Lst And Array1(Lst) >= PivotVal
-                Lst = Lst - 1
-            Loop
-            If First < Lst Then
-                Array1(First) = Array1(Lst)
-                Array2(First) = Array2(Lst)
-                Array3(First) = Array3(Lst)
-
-                First = First + 1
-                Do While First < Lst And Array1(First) <= PivotVal
-                    First = First + 1
-                Loop
-                If First < Lst Then
-                    Array1(Lst) = Array1(First)
-                    Array2(Lst) = Array2(First)
-                    Array3(Lst) = Array3(First)
-
-                    Lst = Lst - 1
-                End If
-            End If
-        Loop
-
-        Array1(First) = PivotVal
-        Array2(First) = temp_swap2
-        Array3(First) = temp_swap3
-
-        Return First
-    End Function
-    ''' <summary>
-    ''' Same steps as Split4QSort5A, with three companion arrays.
-    ''' </summary>
-    Private Function Split4QSort4A(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByRef Array4 As Object, ByVal LowerInd As Integer, ByVal UpperInd As Integer) As Integer
-        Dim temp_swap2 As Object, temp_swap3 As Object, temp_swap4 As Object
-        Dim First As Integer, Lst As Integer, Mid As Integer
-        Dim PivotVal As Object
-
-        First = LowerInd
-        Lst = UpperInd
-
-        Mid = CInt((First + Lst) / 2)
-        Dim PivotInd As Integer
-        If Array1(First) >= Array1(Lst) And Array1(Lst) >= Array1(Mid) Then
-            PivotInd = Lst
-        ElseIf Array1(First) >= Array1(Mid) And Array1(Mid) >= Array1(Lst) Then
-            PivotInd = Mid
-        Else
-            PivotInd = First
-        End If
-        PivotVal = Array1(PivotInd)
-
-        Array1(PivotInd) = Array1(First)
-        temp_swap2 = Array2(PivotInd)
-        Array2(PivotInd) = Array2(First)
-        temp_swap3 = Array3(PivotInd)
-        Array3(PivotInd) = Array3(First)
-        temp_swap4 = Array4(PivotInd)
-        Array4(PivotInd) = Array4(First)
+        Dim PivotRow(Arrays.Length - 1) As Object
+        For k As Integer = 0 To Arrays.Length - 1
+            PivotRow(k) = Arrays(k)(PivotInd)
+        Next
+        CopyRow(First, PivotInd, Arrays)
+        Dim PivotVal As Object = PivotRow(0)
 
         Do Until First = Lst
             Do While First < Lst And Array1(Lst) >= PivotVal
                 Lst = Lst - 1
             Loop
             If First < Lst Then
-                Array1(First) = Array1(Lst)
-                Array2(First) = Array2(Lst)
-                Array3(First) = Array3(Lst)
-                Array4(First) = Array4(Lst)
-
+                CopyRow(Lst, First, Arrays)
                 First = First + 1
                 Do While First < Lst And Array1(First) <= PivotVal
                     First = First + 1
                 Loop
                 If First < Lst Then
-                    Array1(Lst) = Array1(First)
-                    Array2(Lst) = Array2(First)
-                    Array3(Lst) = Array3(First)
-                    Array4(Lst) = Array4(First)
-
+                    CopyRow(First, Lst, Arrays)
                     Lst = Lst - 1
                 End If
             End If
         Loop
 
-        Array1(First) = PivotVal
-        Array2(First) = temp_swap2
-        Array3(First) = temp_swap3
-        Array4(First) = temp_swap4
-
+        For k As Integer = 0 To Arrays.Length - 1
+            Arrays(k)(First) = PivotRow(k)
+        Next
         Return First
     End Function
+    Private Sub CopyRow(ByVal FromInd As Integer, ByVal ToInd As Integer, ByVal Arrays() As Object)
+        For Each InArray As Object In Arrays
+            InArray(ToInd) = InArray(FromInd)
+        Next
+    End Sub
     ''' <summary>
-    ''' Sorts Array1 ascending from LowerInd to UpperInd, and moves the rows of Array2 and Array3
+    ''' Sorts Arrays(0) ascending from LowerInd to UpperInd, and moves the rows of the other arrays
     ''' with it. Equal keys keep no particular order.
     ''' </summary>
-    Public Sub QuickSort3ArrayA(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByVal LowerInd As Integer, ByVal UpperInd As Integer)
+    Private Sub QuickSortRows(ByVal LowerInd As Integer, ByVal UpperInd As Integer, ByVal ParamArray Arrays() As Object)
         Dim MidInd As Integer
         ' The smaller part is sorted by recursion and the larger one by the loop, so the depth
         ' stays below log2 of the count even on sorted input.
         Do While LowerInd < UpperInd
-            MidInd = Split4QSort3A(Array1, Array2, Array3, LowerInd, UpperInd)
+            MidInd = Split4QSortRows(LowerInd, UpperInd, Arrays)
             If MidInd - LowerInd < UpperInd - MidInd Then
-                QuickSort3ArrayA(Array1, Array2, Array3, LowerInd, MidInd - 1)
+                QuickSortRows(LowerInd, MidInd - 1, Arrays)
                 LowerInd = MidInd + 1
             Else
-                QuickSort3ArrayA(Array1, Array2, Array3, MidInd + 1, UpperInd)
+                QuickSortRows(MidInd + 1, UpperInd, Arrays)
                 UpperInd = MidInd - 1
             End If
         Loop
     End Sub
-    ''' <summary>
-    ''' As QuickSort3ArrayA, with three companion arrays.
-    ''' </summary>
+    Public Sub QuickSort3ArrayA(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByVal LowerInd As Integer, ByVal UpperInd As Integer)
+        QuickSortRows(LowerInd, UpperInd, Array1, Array2, Array3)
+    End Sub
     Public Sub QuickSort4ArrayA(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByRef Array4 As Object, ByVal LowerInd As Integer, ByVal UpperInd As Integer)
-        Dim MidInd As Integer
-        Do While LowerInd < UpperInd
-            MidInd = Split4QSort4A(Array1, Array2, Array3, Array4, LowerInd, UpperInd)
-            If MidInd - LowerInd < UpperInd - MidInd Then
-                QuickSort4ArrayA(Array1, Array2, Array3, Array4, LowerInd, MidInd - 1)
-                LowerInd = MidInd + 1
-            Else
-                QuickSort4ArrayA(Array1, Array2, Array3, Array4, MidInd + 1, UpperInd)
-                UpperInd = MidInd - 1
-            End If
-        Loop
+        QuickSortRows(LowerInd, UpperInd, Array1, Array2, Array3, Array4)
     End Sub
     ''' <summary>
-    ''' As QuickSort3ArrayA, with four companion arrays.
+    ''' As QuickSortRows, with Split4QSort5A.
     ''' </summary>
     Public Sub QuickSort5ArrayA(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByRef Array4 As Object, ByRef Array5 As Object, ByVal LowerInd As Integer, ByVal UpperInd As Integer)
         Dim MidInd As Integer
@@ -531,7 +451,7 @@ Partial Module XuSortRank
         Loop
     End Sub
     ''' <summary>
-    ''' As QuickSort3ArrayA, with five companion arrays.
+    ''' As QuickSortRows, with Split4QSort6A.
     ''' </summary>
     Public Sub QuickSort6ArrayA(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByRef Array4 As Object, ByRef Array5 As Object, ByRef Array6 As Object, ByVal LowerInd As Integer, ByVal UpperInd As Integer)
         Dim MidInd As Integer
