@@ -333,6 +333,8 @@ Partial Module XuSortRank
                 C3 = C3 + 1
             Next i
         End If
+        ' Each shared entry left one slot unused at the end, so the array is cut to the C3 written.
+        ReDim Preserve MArray(C3 - 1)
         Return MArray
     End Function
 End Module

@@ -626,9 +626,12 @@ Friend Class clsMathnetNumericsStats
         Dim MaxTD As Double = MaxTA
         Dim TDInc As Double = (MaxTD - MinTD) / TA
         Dim BestTA As Double
-        ' A trial must beat 1e20 to be recorded. If none does, BestTA stays 0 and 1e20 is
-        ' returned.
+        ' A trial must beat 1e20 to be recorded. If none does, BestTA stays 0, 1e20 is returned
+        ' and Param is left as it came.
         Dim BestRSS As Double = 1.0E+20
+        Dim BestRSSPara() As Double = {}
+        ' 1, or -1 once the full range is scanned again from a negative SD guess.
+        Dim SDGuessSign As Double = 1
         'minimizer used
 
         Dim minimizer As New NelderMeadSimplex(1.0E-10, NumIter)
@@ -647,8 +650,9 @@ Friend Class clsMathnetNumericsStats
             For i = 0 To TA
                 mTA = MinTD + i * TDInc
 
-                ' Before each trial the SD guess is reset to the trial onset plus 15.
-                initGuessVect(2) = mTA + 15
+                ' Before each trial the SD guess is reset to the trial onset plus 15, negated in
+                ' the second scan of the full range.
+                initGuessVect(2) = SDGuessSign * (mTA + 15)
                 Try
                     result = minimizer.FindMinimum([OF], initGuessVect, initGuessVectFull)
 
@@ -656,7 +660,7 @@ Friend Class clsMathnetNumericsStats
                     If BestRSS > RSS Then
                         BestRSS = RSS
                         BestTA = mTA
-
+                        BestRSSPara = result.MinimizingPoint.ToArray
                     End If
                 Catch ex As MathNet.Numerics.Optimization.MaximumIterationsException
                     sErr &= "Reached the maximimum " & NumIter & " iterations when TA = " & mTA.ToString & Environment.NewLine
@@ -667,8 +671,9 @@ Friend Class clsMathnetNumericsStats
             Next
 
             ' The new width is 2·step − 2, so any pass whose step is 2 or less ends the loop.
-            ' MinTA = MaxTA ends it after a single pass.
+            ' MinTA = MaxTA ends it after a single pass. The window never reaches below MinTA.
             MinTD = BestTA - TDInc + 1
+            If MinTD < MinTA Then MinTD = MinTA
             MaxTD = BestTA + TDInc - 1
             ' If the narrowed window reaches past MaxTA, the full range is scanned again; the
             ' second time this happens, the scan stops.
@@ -680,7 +685,7 @@ Friend Class clsMathnetNumericsStats
                     MinTD = MinTA
                     MaxTD = MaxTA
                     'try negative initial guess:
-                    initGuessVect(2) = -initGuessVect(2)
+                    SDGuessSign = -1
                 End If
             End If
             TDInc = (MaxTD - MinTD) / TA
@@ -690,10 +695,10 @@ Friend Class clsMathnetNumericsStats
             End If
         Loop
 
-        If Param IsNot Nothing Then
+        If Param IsNot Nothing AndAlso BestRSS < 1.0E+20 Then
             'output the parameters
-            initGuessCurr = result.MinimizingPoint.ToArray
-            ' Param comes back with four entries: three from the minimizer result, then BestTA.
+            initGuessCurr = BestRSSPara
+            ' Param comes back with four entries: three from the best trial, then BestTA.
             ReDim Param(3)
             For i = 0 To 2
                 Param(i) = initGuessCurr(i)
@@ -771,6 +776,7 @@ Friend Class clsMathnetNumericsStats
                 End Try
             Next
             MinTD = BestTA - TDInc + 1
+            If MinTD < MinTA Then MinTD = MinTA
             MaxTD = BestTA + TDInc - 1
             If MaxTD > MaxTA Then
                 Cnt += 1
@@ -825,6 +831,8 @@ Friend Class clsMathnetNumericsStats
         Dim TDInc As Double = (MaxTD - MinTD) / TA
         Dim BestTA As Double
         Dim BestRSS As Double = 1.0E+20
+        ' 1, or 0.5 once the full range is scanned again from a halved SD guess.
+        Dim SDGuessScale As Double = 1
         'minimizer used
 
         Dim minimizer As New NelderMeadSimplex(1.0E-10, 50000)
@@ -846,7 +854,7 @@ Friend Class clsMathnetNumericsStats
             For i = 0 To TA
                 mTA = MinTD + i * TDInc
 
-                initGuessVect(2) = mTA + 15
+                initGuessVect(2) = SDGuessScale * (mTA + 15)
                 Try
                     result = minimizer.FindMinimum([OF], initGuessVect, initGuessVectFull)
 
@@ -870,6 +878,7 @@ Friend Class clsMathnetNumericsStats
                 End Try
             Next
             MinTD = BestTA - TDInc + 1
+            If MinTD < MinTA Then MinTD = MinTA
             MaxTD = BestTA + TDInc - 1
             If MaxTD > MaxTA Then
                 Cnt += 1
@@ -878,7 +887,7 @@ Friend Class clsMathnetNumericsStats
                 Else
                     MinTD = MinTA
                     MaxTD = MaxTA
-                    initGuessVect(2) = initGuessVect(2) / 2  'try a different initial guess
+                    SDGuessScale = 0.5  'try a different initial guess
                 End If
             End If
             TDInc = (MaxTD - MinTD) / TA
@@ -888,10 +897,10 @@ Friend Class clsMathnetNumericsStats
             End If
         Loop
 
-        If Param IsNot Nothing Then
+        If Param IsNot Nothing AndAlso BestRSS < 1.0E+20 Then
             'output the parameters
-            InitGuessCurr = result.MinimizingPoint.ToArray
-            ' Param ends with five entries: four from the minimizer result, then BestTA.
+            InitGuessCurr = Param
+            ' Param ends with five entries: four from the best trial, then BestTA.
             ReDim Param(4)
             For i = 0 To 3
                 Param(i) = InitGuessCurr(i)
@@ -964,6 +973,7 @@ Friend Class clsMathnetNumericsStats
                 End Try
             Next
             MinTD = BestTA - TDInc + 1
+            If MinTD < MinTA Then MinTD = MinTA
             MaxTD = BestTA + TDInc - 1
             If MaxTD > MaxTA Then
                 Cnt += 1
@@ -1539,7 +1549,8 @@ Friend Class clsMathnetNumericsStats
         Dim Model As IObjectiveModel = ObjectiveFunction.NonlinearModel(AddressOf TD_model, X, Y, Nothing, 2)
         ' The arguments are initial mu and the gradient, step and function tolerances.
         Dim MyLevenbergMarquardtMinimizer As New LevenbergMarquardtMinimizer(InitialMu, 1.0E-15, 1.0E-15, 1.0E-15, -1)
-        Dim StopVector As Vector(Of Double) = New DenseVector(New Double() {0.1, 0.1, 0.1, 20, 43000})
+        ' One scale for each of the four parameters.
+        Dim StopVector As Vector(Of Double) = New DenseVector(New Double() {0.1, 0.1, 0.1, 20})
         Return MyLevenbergMarquardtMinimizer.FindMinimum(Model, TD_Start, TD_LB, TD_UB, StopVector)
 
     End Function
@@ -1607,7 +1618,11 @@ Friend Class clsMathnetNumericsStats
         RSS = result.FunctionInfoAtMinimum.Value
         ParamList = result.MinimizingPoint.ToArray
         lnL = -X.Length / 2 * (Math.Log(RSS) + Math.Log(2 * Math.PI / X.Length) + 1)
-        Pred = GetPred(ParamList)
+        ' Predictions of the fitted quadratic b0 + b1·x + b2·x².
+        ReDim Pred(X.Length - 1)
+        For i = 0 To X.Length - 1
+            Pred(i) = ParamList(0) + ParamList(1) * X(i) + ParamList(2) * X(i) ^ 2
+        Next
 
     End Sub
     ''' <summary>
@@ -1639,7 +1654,10 @@ Friend Class clsMathnetNumericsStats
         RSS = result.FunctionInfoAtMinimum.Value
         ParamList = result.MinimizingPoint.ToArray
         lnL = -X.Length / 2 * (Math.Log(RSS) + Math.Log(2 * Math.PI / X.Length) + 1)
-        Pred = GetPred(ParamList)
+        ReDim Pred(X.Length - 1)
+        For i = 0 To X.Length - 1
+            Pred(i) = ParamList(0) + ParamList(1) * X(i) + ParamList(2) * X(i) ^ 2
+        Next
 
     End Sub
 

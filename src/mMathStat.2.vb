@@ -35,11 +35,11 @@ Partial Module mMathStat
 
     End Sub
 
-    Public Sub CheckDimension(ArrayName As Object, ArrayCount As Integer, NumRemain As Integer, ArraySizeIncre As Integer)
+    Public Sub CheckDimension(ByRef ArrayName As Object, ArrayCount As Integer, NumRemain As Integer, ArraySizeIncre As Integer)
         '**
         'Purpose: Check if an array has enough boxes.
         '         Redim an array if it is not enough.
-        'Input: Arrayname >> name of array (e.g. ByVal IDArray as Object)
+        'Input: Arrayname >> name of array (e.g. ByRef IDArray as Object)
         '								where object type is used.
         '       ArrayCount >> current number of elements in the array.
         '       NumRemain >> number of elements to be further added.
@@ -470,7 +470,7 @@ Partial Module mMathStat
         '**
         Dim I As Short
 
-        If NumCase < 2 Then
+        If NumCase < 1 Then
             SS = 0
         Else
             SS = 0

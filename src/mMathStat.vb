@@ -133,7 +133,7 @@ Partial Module mMathStat
         Next i
         Correl1YtoNx = CorrRet
     End Function
-    Public Function Correl2(ByRef NumArray1() As Double, ByRef NumArray2() As Double, ByVal LowInd As Long, ByVal HighInd As Long, ByVal ReturnSumX As Double) As Double
+    Public Function Correl2(ByRef NumArray1() As Double, ByRef NumArray2() As Double, ByVal LowInd As Long, ByVal HighInd As Long, ByRef ReturnSumX As Double) As Double
         'This function was converted from Correl().  We no longer check if two arrays contains at least two numbers,
         'I am not sure if correlation can be calculated when there is only one number.
         'Correl2() is used to speed up the computation when FMaxMember() needs to calculate correlation coefs
@@ -388,10 +388,9 @@ Partial Module mMathStat
             End If
             For j = 1 To NumVar - 1
                 For k = 0 To j - 1
-                    ' Off-diagonal entries divide the centred cross products by NumCase, while the
-                    ' diagonal below divides by NumCase - 1. Only the lower triangle and the
-                    ' diagonal are filled.
-                    OutCovMat(j, k) = CPMat(j, k) / NumCase
+                    ' Off-diagonal entries divide the centred cross products by NumCase - 1, as the
+                    ' diagonal below does. Only the lower triangle and the diagonal are filled.
+                    OutCovMat(j, k) = CPMat(j, k) / (NumCase - 1)
                 Next k
             Next j
             For k = 0 To NumVar - 1
@@ -402,23 +401,23 @@ Partial Module mMathStat
                 OutCovMat(k, k) = VarSum / (NumCase - 1)
             Next k
         Else
-            ReDim CPMat(NumCase - 1, NumCase - 1)
-            ReDim MultMean(NumCase - 1)
-            If Not GetCPLM(InMat, CPMat, NumVar, NumCase, MultMean, bVarInCol) Then
+            ReDim CPMat(NumVar - 1, NumVar - 1)
+            ReDim MultMean(NumVar - 1)
+            If Not GetCPLM(InMat, CPMat, NumCase, NumVar, MultMean, bVarInCol) Then
                 GetCovMat = False
                 Exit Function
             End If
-            For j = 1 To NumCase - 1
+            For j = 1 To NumVar - 1
                 For k = 0 To j - 1
-                    OutCovMat(j, k) = CPMat(j, k) / NumVar
+                    OutCovMat(j, k) = CPMat(j, k) / (NumCase - 1)
                 Next k
             Next j
-            For j = 0 To NumCase - 1
+            For j = 0 To NumVar - 1
                 VarSum = 0
-                For k = 0 To NumVar - 1
+                For k = 0 To NumCase - 1
                     VarSum += (InMat(j, k) - MultMean(j)) ^ 2
                 Next k
-                OutCovMat(j, j) = VarSum / (NumVar - 1)
+                OutCovMat(j, j) = VarSum / (NumCase - 1)
             Next j
 
 
@@ -475,15 +474,21 @@ Partial Module mMathStat
         Next i
         ProgressBar1.Maximum = NumCol
         Dim Square1, Sum1 As Double
+        Dim N As Integer
         For j = 0 To NumCol - 1
             Square1 = 0
             Sum1 = 0
+            N = 0
             For i = 0 To NumRow - 1
-                Square1 += DataMat(i, j) ^ 2
-                Sum1 += DataMat(i, j)
+                If DataMat(i, j) <> MissingVal Then
+                    Square1 += DataMat(i, j) ^ 2
+                    Sum1 += DataMat(i, j)
+                    N += 1
+                End If
             Next i
-            ' Equals the sample variance, e.g. 1,2,3 gives (3 * 14 - 36) / (3 * 2) = 1.
-            CovMat(j, j) = (NumRow * Square1 - Sum1 ^ 2) / (NumRow * (NumRow - 1))
+            ' The sample variance of the N values that are not missing, e.g. 1,2,3 gives
+            ' (3 * 14 - 36) / (3 * 2) = 1.
+            CovMat(j, j) = (N * Square1 - Sum1 ^ 2) / (N * (N - 1))
             ProgressBar1.Value = j
         Next j
         ProgressBar1.Value = 0
@@ -496,14 +501,19 @@ Partial Module mMathStat
             Next j
         Next i
         Dim Square1, Sum1 As Double
+        Dim N As Integer
         For j = 0 To NumCol - 1
             Square1 = 0
             Sum1 = 0
+            N = 0
             For i = 0 To NumRow - 1
-                Square1 += DataMat(i, j) ^ 2
-                Sum1 += DataMat(i, j)
+                If DataMat(i, j) <> MissingVal Then
+                    Square1 += DataMat(i, j) ^ 2
+                    Sum1 += DataMat(i, j)
+                    N += 1
+                End If
             Next i
-            CovMat(j, j) = (NumRow * Square1 - Sum1 ^ 2) / (NumRow * (NumRow - 1))
+            CovMat(j, j) = (N * Square1 - Sum1 ^ 2) / (N * (N - 1))
         Next j
     End Sub
     Public Function GetPartialR23(ByVal R23 As Double, ByVal R12 As Double, ByVal R13 As Double) As Double

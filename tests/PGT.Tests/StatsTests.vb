@@ -101,4 +101,90 @@ Public Class StatsTests
                      "2 / 4          1  Inside a range not different" & vbCrLf &
                      "1 / 2          1      6.000     0.00009     0.02500  Different" & vbCrLf & Rule & vbCrLf & vbCrLf, s)
     End Sub
+
+    <Fact>
+    Public Sub CovarianceMatricesDivideByNMinus1AndSkipMissingValues()
+        ' Variables (1, 3, 5) and (2, 4, 7): variances 4 and 19/3, covariance 10 / 2.
+        Dim M(,) As Double = {{1, 2}, {3, 4}, {5, 7}}
+        Dim T(,) As Double = {{1, 3, 5}, {2, 4, 7}}
+        For Each bVarInCol As Boolean In {True, False}
+            Dim Cov(1, 1) As Double
+            Assert.True(mMathStat.GetCovMat(If(bVarInCol, M, T), Cov, 3, 2, bVarInCol))
+            Assert.Equal({4, 5, Math.Round(19 / 3, 9)}, {Cov(0, 0), Cov(1, 0), Cov(1, 1)}.Select(Function(x) Math.Round(x, 9)))
+        Next
+        ' -9 marks a missing value: the first column's variance is that of 1, 2, 3.
+        Dim D(,) As Double = {{1, 2}, {2, 4}, {3, 6}, {-9, 8}}
+        Dim Cov1(1, 1) As Double, Cov2(1, 1) As Double
+        Using Bar As New ProgressBar
+            mMathStat.GetCovMatWithMissing(D, Cov1, 4, 2, Bar, -9)
+        End Using
+        mMathStat.GetCovMatWithMissing2(D, Cov2, 4, 2, -9)
+        Assert.Equal({1, Math.Round(20 / 3, 9)}, {Cov1(0, 0), Cov1(1, 1)}.Select(Function(x) Math.Round(x, 9)))
+        Assert.Equal({1, Math.Round(20 / 3, 9)}, {Cov2(0, 0), Cov2(1, 1)}.Select(Function(x) Math.Round(x, 9)))
+    End Sub
+
+    <Fact>
+    Public Sub OutputsPassedByReferenceReachTheCaller()
+        Dim SumX As Double
+        Assert.Equal(1, mMathStat.Correl2({1.0, 2, 3}, {2.0, 4, 6}, 0, 2, SumX), 9)
+        Assert.Equal(6, SumX)
+        ' An array too small for two more items grows by ten.
+        Dim IDs As Object = New Integer(1) {}
+        mMathStat.CheckDimension(IDs, 1, 2, 10)
+        Assert.Equal(11, UBound(IDs))
+    End Sub
+
+    ''' <summary>
+    ''' The onset scans' objective at TD, TAToTDRatio, SD and onset TA, with weights 1.
+    ''' </summary>
+    Private Shared Function OnsetRSS(X As Double(), Y As Double(), TD As Double, K As Double, SD As Double, TA As Double) As Double
+        Return X.Select(Function(x1, i) If(TA > x1, TA - x1 + 1, 1) * (Y(i) - (1.5 * TD * (x1 - TA) + TD / 2 / K * (Trigonometry.StableLogCosh(K * (x1 - SD)) - Trigonometry.StableLogCosh(K * (TA - SD))))) ^ 2).Sum()
+    End Function
+
+    ''' <summary>
+    ''' The onset model with TD 1, TAToTDRatio 0.5, SD 20 and onset 8 at x = 0 to 40.
+    ''' </summary>
+    Private Shared Function OnsetData(ByRef X As Double()) As Double()
+        X = Enumerable.Range(0, 41).Select(Function(i) CDbl(i)).ToArray()
+        Return X.Select(Function(x1) 1.5 * (x1 - 8) + (Math.Log(Math.Cosh(0.5 * (x1 - 20))) - Math.Log(Math.Cosh(0.5 * (8 - 20))))).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub OnsetScansReturnTheBestTrialWithinTheRange()
+        ' Scanned from 12, the best onset is the range's lower end, and the scan's last trial is
+        ' not its best.
+        Dim X As Double() = Nothing, Y As Double() = OnsetData(X)
+        Dim rp As New clsMathnetNumericsStats
+        Dim P As Double() = {}
+        Dim RSS As Double = rp.NonLinearRSS_fixedTA(X, Y, {1, 0.5, 20}, 12, 40, P)
+        Assert.Equal(4, P.Length)
+        Assert.InRange(P(3), 12, 40)
+        Assert.Equal(RSS, OnsetRSS(X, Y, P(0), P(1), P(2), P(3)), 6)
+        RSS = rp.NonLinearWeightedRSS_fixedTA(X, Y, {1, 0.5, 20, 0}, X.Select(Function(x1) 1.0).ToArray(), 12, 40, P)
+        Assert.Equal(5, P.Length)
+        Assert.InRange(P(4), 12, 40)
+        Assert.Equal(RSS, OnsetRSS(X, Y, P(0), P(1), P(2), P(4)), 6)
+        ' When every trial stops at its iteration limit, 1e20 comes back and Param is kept.
+        Assert.Equal(1.0E+20, rp.NonLinearRSS_fixedTA(X, Y, {1, 0.5, 20}, 12, 40, P, 1))
+        Assert.Equal(5, P.Length)
+    End Sub
+
+    <Fact>
+    Public Sub QuadraticAndBoundedFitsUseTheirOwnParameters()
+        Dim X As Double() = Enumerable.Range(0, 10).Select(Function(i) CDbl(i)).ToArray()
+        Dim Y As Double() = X.Select(Function(x1) 1 + 4 * x1 + 2 * x1 * x1).ToArray()
+        Dim rp As New clsMathnetNumericsStats
+        Dim P As Double() = Nothing, Pred As Double() = Nothing, RSS, lnL As Double
+        ' Predictions are the fitted quadratic's, from its three coefficients.
+        rp.ConstrainedPoly(X, Y, {1, 4, 2}, 2, P, Pred, RSS, lnL)
+        Assert.Equal(X.Select(Function(x1) P(0) + P(1) * x1 + P(2) * x1 ^ 2), Pred)
+        rp.ConstrainedPolyWt(X, Y, {1, 4, 2}, 2, P, X.Select(Function(x1) 1.0).ToArray(), Pred, RSS, lnL)
+        Assert.Equal(X.Select(Function(x1) P(0) + P(1) * x1 + P(2) * x1 ^ 2), Pred)
+        ' The bounded fit of the onset model reads the points that the last fit loaded.
+        Y = OnsetData(X)
+        rp.NonLinearRSS(X, Y, {1, 0.5, 20, 8})
+        Dim V = Function(a As Double()) MathNet.Numerics.LinearAlgebra.Vector(Of Double).Build.DenseOfArray(a)
+        Dim r = rp.TD_LM_Der(V(X), V(Y), V({1.2, 0.6, 18, 7}), V({0.1, 0.1, 0, 0}), V({10, 10, 40, 40}))
+        Assert.Equal({1, 0.5, 20, 8}, r.MinimizingPoint.Select(Function(p1) Math.Round(p1, 3)))
+    End Sub
 End Class

@@ -59,4 +59,19 @@ Public Class StrUtilSortTests
         Assert.Equal({0, 1, 1, 2, 2}, DirectCast(Keys, Integer()))
         Assert.Equal({"e", "b", "d", "a", "c"}, DirectCast(Names, String()))
     End Sub
+
+    <Fact>
+    Public Sub MergeKeepsOneCopyOfASharedEntryAndNoEmptySlots()
+        Assert.Equal({"a", "b", "c", "d"}, XuSortRank.MergeTwoSortedStrArray({"a", "b", "c"}, 3, {"b", "d"}, 2))
+    End Sub
+
+    <Fact>
+    Public Sub RunExeAndWaitReadsAChildThatFillsBothPipes()
+        ' 200 kB to standard error before any output: more than a pipe holds.
+        Dim sOut As String = "", sErr As String = ""
+        Dim Run = Threading.Tasks.Task.Run(Function() mConsole.RunExeAndWait("/bin/sh", "-c ""head -c 200000 /dev/zero | tr '\0' e >&2; echo out""", "/", True, True, sOut, sErr))
+        Assert.True(Run.Wait(20000))
+        Assert.Equal("out" & vbLf, sOut)
+        Assert.Equal(200000, sErr.Length)
+    End Sub
 End Class
