@@ -87,9 +87,8 @@ Public Class dlgDistributionArea
         sOutFile = System.IO.Path.ChangeExtension(sInFile, "out")
         If System.IO.File.Exists(sInFile) Then
             txtInFile.Text = sInFile
+            txtOutFile.Text = sOutFile
         End If
-
-        txtOutFile.Text = sOutFile
     End Sub
 
     Private Sub rbMultiTaxonOneFile_CheckedChanged(sender As Object, e As EventArgs) Handles rbMultiTaxonOneFile.CheckedChanged
@@ -134,9 +133,8 @@ Public Class dlgDistributionArea
         Dim StartRow As Integer
         Dim sSeparator As String
 
-        ' DialogResult is set before validating, so any Exit Sub below still closes the modal
-        ' dialog with mDone False, and the caller's GetInput function returns False.
-        Me.DialogResult = System.Windows.Forms.DialogResult.OK
+        ' DialogResult is set only once every check has passed, so any Exit Sub below keeps the
+        ' dialog open for correction.
         Dim sInFile As String = txtInFile.Text
 
         If Not System.IO.File.Exists(sInFile) Then
@@ -171,7 +169,7 @@ Public Class dlgDistributionArea
         End If
 
         ' Moves nRows back to the last non-blank line, so trailing empty lines are not parsed.
-        ' Blank lines earlier in the file are still read.
+        ' Blank lines earlier in the file are skipped below.
         For i = nRows To 0 Step -1
             If Trim(Rows(i)) <> "" Then
                 nRows = i
@@ -203,35 +201,43 @@ Public Class dlgDistributionArea
         ReDim mGroupID(nRows)
 
         nData = 0
-        If sSeparator = " " Then
-            For nRow = StartRow To nRows
-                ' Only a "#" in the very first character marks a comment row. An indented "#" is
-                ' parsed as data.
-                If Strings.Left(Rows(nRow), 1) <> "#" Then
-                    mStrUtil.LineParser3(Rows(nRow), nFields, sParts, " ")
-                    For j1 = 0 To 3
-                        mTaxon(nData) = sParts(fields(0))
-                        mLat(nData) = CDbl(sParts(fields(1)))
-                        mLng(nData) = CDbl(sParts(fields(2)))
-                        mGroupID(nData) = CDbl(sParts(fields(3)))
-                    Next j1
-                    nData = nData + 1
-                End If
-            Next nRow
-        Else
-            For nRow = StartRow To nRows
-                If Strings.Left(Rows(nRow), 1) <> "#" Then
-                    sParts = Rows(nRow).Split(sSeparator)
-                    For j1 = 0 To 3
-                        mTaxon(nData) = sParts(fields(0))
-                        mLat(nData) = CDbl(sParts(fields(1)))
-                        mLng(nData) = CDbl(sParts(fields(2)))
-                        mGroupID(nData) = CDbl(sParts(fields(3)))
-                    Next j1
-                    nData = nData + 1
-                End If
-            Next nRow
-        End If
+        ' A row that can't be read as taxon, latitude, longitude and GroupID, such as a header row
+        ' with the header box unticked, is named in a message and the dialog stays open.
+        Try
+            If sSeparator = " " Then
+                For nRow = StartRow To nRows
+                    ' Only a "#" in the very first character marks a comment row. An indented "#" is
+                    ' parsed as data.
+                    If Strings.Left(Rows(nRow), 1) <> "#" AndAlso Trim(Rows(nRow)) <> "" Then
+                        mStrUtil.LineParser3(Rows(nRow), nFields, sParts, " ")
+                        For j1 = 0 To 3
+                            mTaxon(nData) = sParts(fields(0))
+                            mLat(nData) = CDbl(sParts(fields(1)))
+                            mLng(nData) = CDbl(sParts(fields(2)))
+                            mGroupID(nData) = CDbl(sParts(fields(3)))
+                        Next j1
+                        nData = nData + 1
+                    End If
+                Next nRow
+            Else
+                For nRow = StartRow To nRows
+                    If Strings.Left(Rows(nRow), 1) <> "#" AndAlso Trim(Rows(nRow)) <> "" Then
+                        sParts = Rows(nRow).Split(sSeparator)
+                        For j1 = 0 To 3
+                            mTaxon(nData) = sParts(fields(0))
+                            mLat(nData) = CDbl(sParts(fields(1)))
+                            mLng(nData) = CDbl(sParts(fields(2)))
+                            mGroupID(nData) = CDbl(sParts(fields(3)))
+                        Next j1
+                        nData = nData + 1
+                    End If
+                Next nRow
+            End If
+        Catch ex As Exception
+            MsgBox("Row " & nRow + 1 & " of your input file cannot be read as taxon, latitude, longitude and GroupID: " & Rows(nRow) & Environment.NewLine &
+                   "If it is a header row, please tick the header box.", vbInformation)
+            Exit Sub
+        End Try
         ' If every row is skipped, nData is 0 and the arrays end with upper bound -1, which makes
         ' them empty.
         ReDim Preserve mTaxon(nData - 1)
@@ -267,6 +273,7 @@ Public Class dlgDistributionArea
             End If
         End If
         mInfile = sInFile
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         mDone = True
         Me.Close()
     End Sub

@@ -20,7 +20,6 @@ Public Class dlgOpen2
     End Function
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
-        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         'check match of names
         If chkNameMatch.Checked = True OrElse MsgBox("Have you checked that the OTU names in the tree file perfectly match those in the Geo data file?", MsgBoxStyle.YesNo) <> MsgBoxResult.No Then
             ' Reached when the box is ticked, which skips the prompt, or when the prompt is
@@ -40,7 +39,8 @@ Public Class dlgOpen2
                 Exit Sub
             End If
             ' Set only after both paths exist, so GetTreeGeoInput returns True only for existing
-            ' files.
+            ' files; until then the dialog stays open for correction.
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
             mDone = True
             Me.Close()
         End If

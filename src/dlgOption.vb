@@ -27,22 +27,22 @@ Public Class dlgOption
     Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
         Dim sFileOptions As String
 
-        ' sOpenDir is assigned before the check, so it keeps the typed text even when the check
-        ' fails and the dialog stays open.
-        sOpenDir = txtInDir.Text
-        If System.IO.Directory.Exists(sOpenDir) = False Then
-            MsgBox("The specified input directory: " & sOpenDir & " does not exist.")
+        ' sOpenDir and sSaveDir are assigned only after both checks pass, so a failed check
+        ' followed by Cancel leaves them as they were.
+        If System.IO.Directory.Exists(txtInDir.Text) = False Then
+            MsgBox("The specified input directory: " & txtInDir.Text & " does not exist.")
             txtInDir.Focus()
             ' Returning without closing keeps the dialog open for correction.
             Return
 
         End If
-        sSaveDir = txtOutDir.Text
-        If System.IO.Directory.Exists(sSaveDir) = False Then
-            MsgBox("The specified output directory: " & sSaveDir & " does not exist.")
+        If System.IO.Directory.Exists(txtOutDir.Text) = False Then
+            MsgBox("The specified output directory: " & txtOutDir.Text & " does not exist.")
             txtOutDir.Focus()
             Return
         End If
+        sOpenDir = txtInDir.Text
+        sSaveDir = txtOutDir.Text
         ' One key=value pair per line, for example "DragMouseButton=Left".
         sFileOptions = "OpenDir=" & sOpenDir & vbCrLf & "SaveDir=" & sSaveDir & vbCrLf & "DragMouseButton=" & IIf(mDragMouseButtonLeft, "Left", "Right")
 
@@ -91,7 +91,7 @@ Public Class dlgOption
             If Directory.Exists(txtOutDir.Text) Then
                 .SelectedPath = txtOutDir.Text
             Else
-                .SelectedPath = sOpenDir
+                .SelectedPath = sSaveDir
             End If
             .ShowNewFolderButton = True
             .Description = "Result directory"

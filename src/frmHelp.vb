@@ -94,6 +94,8 @@ Public Class frmHelp
         PictureBox1.BringToFront()
 
         Dim bmp As Bitmap
+        ' Kept so it can be disposed once a new figure replaces it.
+        Dim OldImage As Image = PictureBox1.Image
 
         Select Case sSelName
             Case "r2PGT_Win1"
@@ -119,6 +121,7 @@ Public Class frmHelp
             Case Else
                 TreeView1.SelectedNode.Expand()
         End Select
+        If OldImage IsNot Nothing AndAlso OldImage IsNot PictureBox1.Image Then OldImage.Dispose()
 
         ' Zoom scales the image to fit the pane while keeping its aspect ratio.
         PictureBox1.SizeMode = PictureBoxSizeMode.Zoom

@@ -53,8 +53,9 @@ Public Class frmPGT
             For i = 0 To lineLst.Length - 1
                 NumLine = InStr(lineLst(i), "=")
                 ' Each line is read as Key=Value. The key is the text before the first '=' and the
-                ' value is everything after it, so a value may itself contain '='.
-                Select Case Microsoft.VisualBasic.Left(lineLst(i), NumLine - 1)
+                ' value is everything after it, so a value may itself contain '='. A line without
+                ' '=' has an empty key and is skipped.
+                Select Case Microsoft.VisualBasic.Left(lineLst(i), Math.Max(NumLine - 1, 0))
                     Case "SaveDir"
                         mPGT.sSaveDir = Mid(lineLst(i), NumLine + 1)
                     Case "OpenDir"
@@ -232,9 +233,9 @@ Public Class frmPGT
             Next i
             Lat_Mean = Lat_Mean / NOTU
             Lng_Mean = Lng_Mean / NOTU
-            'To save time I use n-1 not 3(NOTU-1) as the denominator
-            Lat_Var = Lat2_Mean / 3 - Lat_Mean * Lat_Mean
-            Lng_Var = Lng2_Mean / 3 - Lng_Mean * Lng_Mean
+            'To save time I use n, not n-1, as the denominator: enough to compare the spreads
+            Lat_Var = Lat2_Mean / NOTU - Lat_Mean * Lat_Mean
+            Lng_Var = Lng2_Mean / NOTU - Lng_Mean * Lng_Mean
             ' The coordinate with the larger spread is passed first, and names travel in the same
             ' call so rows stay aligned.
             If Lat_Var > Lng_Var Then
@@ -307,6 +308,8 @@ Public Class frmPGT
         myMap.Zoom = nZoom
     End Sub
     Private Sub mnuFilePrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFilePrint.Click
+        ' Removed first, so a second Print does not attach the handler twice.
+        RemoveHandler PrintDocument1.PrintPage, AddressOf Me.PrintDocument1_PrintPage
         AddHandler PrintDocument1.PrintPage, AddressOf Me.PrintDocument1_PrintPage
         PrintPreviewDialog1.Document = PrintDocument1
         PrintPreviewDialog1.ShowDialog()
@@ -326,6 +329,7 @@ Public Class frmPGT
 
         'Draw a bitmap into this rectangle.
         e.Graphics.DrawImage(bm, rect)
+        bm.Dispose()
     End Sub
     Private Sub mnuFileSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileSave.Click
         Dim ImageOutFile As String
@@ -336,7 +340,9 @@ Public Class frmPGT
         If ImageOutFile = "" Then Exit Sub
         ' With no format given, the bitmap is written with the PNG encoder, matching the "png"
         ' filter.
-        myMap.ToImage.Save(ImageOutFile)
+        Using bm As Bitmap = myMap.ToImage
+            bm.Save(ImageOutFile)
+        End Using
     End Sub
 
     ''' <summary>
@@ -937,7 +943,8 @@ Public Class frmPGT
         sInput = InputBox("Please enter the degrees to rotate (to the left)", "Input", 3)
         ' Cancel returns an empty string and leaves the bearing unchanged.
         If sInput = "" Then Exit Sub
-        DegToRotate = CSng(sInput)
+        ' Text that is not a number is ignored like Cancel.
+        If Not Single.TryParse(sInput, DegToRotate) Then Exit Sub
         myMap.Bearing = DegToRotate
     End Sub
 
@@ -987,7 +994,7 @@ Public Class frmPGT
             GroupLatitude = GroupLatitude + Latitude(i)
             PtLatLng = New PointLatLng(Longitude(i), Latitude(i))
             PointPGT.Add(PtLatLng)
-            sbProgress.ProgressBar.Value = 0
+            sbProgress.ProgressBar.Value = i
         Next i
         sbProgress.ProgressBar.Value = 0
         GroupLongitude = GroupLongitude / sTaxon.Length

@@ -14,8 +14,8 @@ Module mPlotTree
     Private mMapMarker(259) As String
     Private mDictGeo As Dictionary(Of String, PointLatLng)
     ''' <summary>
-    ''' This is set only after the built-in types are filled. Until then every call runs
-    ''' InitializeMarkerType again, and once it is set no call fills either table again.
+    ''' This is set only after the built-in types are filled, and no call with built-in markers
+    ''' fills that table again. Every call with custom markers fills the image path table.
     ''' </summary>
     Private mMarkerInitialized As Boolean
     Private mRoutePoints As List(Of PointLatLng)
@@ -366,7 +366,7 @@ Module mPlotTree
         ' the map.
         Dim MarkersOverlay As New GMapOverlay("markers")
 
-        If Not mMarkerInitialized Then
+        If bCustomMarker OrElse Not mMarkerInitialized Then
             InitializeMarkerType(bCustomMarker)
         End If
 
@@ -448,7 +448,7 @@ Module mPlotTree
         Dim RoutePen As New Pen(Color.Red, 10)
         Dim MarkersOverlay As New GMapOverlay("markers")
 
-        If Not mMarkerInitialized Then
+        If bCustomMarker OrElse Not mMarkerInitialized Then
             InitializeMarkerType(bCustomMarker)
         End If
 
@@ -481,7 +481,7 @@ Module mPlotTree
         Dim RoutePen As New Pen(Color.Red, 10)
         Dim MarkersOverlay As New GMapOverlay("markers")
 
-        If Not mMarkerInitialized Then
+        If bCustomMarker OrElse Not mMarkerInitialized Then
             InitializeMarkerType(bCustomMarker)
         End If
 
@@ -583,7 +583,7 @@ Module mPlotTree
         ' call until another RePlot changes it.
         mRaiseVal = RaiseVal
 
-        If Not mMarkerInitialized Then
+        If bCustomMarker OrElse Not mMarkerInitialized Then
             InitializeMarkerType(bCustomMarker)
         End If
 
@@ -698,7 +698,7 @@ Module mPlotTree
         Dim MarkersOverlay As New GMapOverlay("markers")
         mScaleFactor = ScaleFactor
 
-        If Not mMarkerInitialized Then
+        If bCustomMarker OrElse Not mMarkerInitialized Then
             InitializeMarkerType(bCustomMarker)
         End If
 

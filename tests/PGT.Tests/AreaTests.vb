@@ -23,15 +23,15 @@ Public Class AreaTests
     End Function
 
     ''' <summary>
-    ''' Fills dlgDistributionArea: comma-separated (or tab) without header, per group or, with sN,
-    ''' subsampled; Method 0 hull, 1 rectangle, 2 asymptotic.
+    ''' Fills dlgDistributionArea: comma-separated (or tab), without header unless bHeader, per
+    ''' group or, with sN, subsampled; Method 0 hull, 1 rectangle, 2 asymptotic.
     ''' </summary>
-    Private Shared Function Answer(sIn As String, sOut As String, Optional sN As String = "", Optional Method As Integer = 0, Optional bTab As Boolean = False) As Action(Of Form)
+    Private Shared Function Answer(sIn As String, sOut As String, Optional sN As String = "", Optional Method As Integer = 0, Optional bTab As Boolean = False, Optional bHeader As Boolean = False) As Action(Of Form)
         Return Modal.Fill(Of dlgDistributionArea)(
             Sub(d)
                 d.txtInFile.Text = sIn
                 d.txtOutFile.Text = sOut
-                d.chkHasHeader.Checked = False
+                d.chkHasHeader.Checked = bHeader
                 If bTab Then d.rbTabSeparated.Checked = True Else d.rbCommaSeparated.Checked = True
                 If sN = "" Then d.rbMultiTaxonOneFile.Checked = True Else d.rbOneTaxonSubsample.Checked = True
                 d.txtSubsampleN.Text = sN
@@ -142,18 +142,24 @@ Public Class AreaTests
     <Fact>
     Public Sub DialogRefusesBadInputAndOffersTheSeparator()
         Dim sIn As String = TempFile(Rows(Square, 1))
+        ' A header row, and a blank line amid the rows.
+        Dim Lines As List(Of String) = Rows(Square, 1).ToList()
+        Lines.Insert(2, "")
+        Lines.Insert(0, "taxon,lat,lng,group")
+        Dim sHdr As String = TempFile(Lines)
+        ' The dialog stays open after each refusal, so one showing takes every answer.
         Using f As New frmPGT, m As New Modal(Answer(sIn & ".none", sIn & ".out"), Modal.Click("OK"),
                                               Answer(sIn, sIn & ".out", "3, 4, 6"), Modal.Click("OK"),
-                                              Answer(sIn, sIn & ".out", bTab:=True), Modal.Click("Yes"))
+                                              Answer(sHdr, sIn & ".out"), Modal.Click("OK"),
+                                              Answer(sHdr, sIn & ".out", bTab:=True, bHeader:=True), Modal.Click("Yes"))
             f.Show()
-            f.FileOpenArea.PerformClick()
-            f.FileOpenArea.PerformClick()
-            Assert.False(File.Exists(sIn & ".out"))
             f.FileOpenArea.PerformClick()
             Assert.Matches("T1_0 +T1_4 +5 +12363\.9978", Report(sIn & ".out"))
             Assert.Contains(".none does not exist", m.Seen(1))
             Assert.Contains("has 5 points, but the 3rd number > 5", m.Seen(3))
-            Assert.Contains("chosen tab as the field separator. Is it likely that the fields are separated by comma?", m.Seen(5))
+            Assert.Contains("Row 1 of your input file cannot be read", m.Seen(5))
+            Assert.Contains("chosen tab as the field separator. Is it likely that the fields are separated by comma?", m.Seen(7))
+            Assert.Equal(8, m.Seen.Count)
         End Using
     End Sub
 

@@ -36,6 +36,9 @@ Friend Class Modal
         ' The answer runs from the message loop rather than inside the tick, because Mono fires
         ' no timer while its tick runs and an answer may open another modal window.
         f.BeginInvoke(Sub()
+                          ' Mono keeps a dialog's last result when it is shown again, so it is
+                          ' cleared, as ShowDialog clears it on Windows.
+                          f.DialogResult = DialogResult.None
                           Answer(f)
                           ' A window that stays open with no result, such as a dialog whose check
                           ' failed, is answered again.

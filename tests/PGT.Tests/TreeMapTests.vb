@@ -205,4 +205,18 @@ Public Class TreeMapTests
             Assert.False(f.Visible)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub CustomMarkersFollowBuiltInOnes()
+        ' As at start, before any plot: neither marker table is filled.
+        Dim Fields As Func(Of String, FieldInfo) = Function(s) GetType(mPlotTree).GetField(s, BindingFlags.NonPublic Or BindingFlags.Static)
+        Array.Clear(DirectCast(Fields("mMapMarker").GetValue(Nothing), String()), 0, 260)
+        Fields("mMarkerInitialized").SetValue(Nothing, False)
+        Dim Pts As New List(Of PointLatLng) From {New PointLatLng(1, 2), New PointLatLng(3, 4)}
+        Using map As New GMapControl, Bar As New ProgressBar
+            mPlotTree.PlotPoints(Pts, map, {0, 27}, Bar, False)
+            mPlotTree.PlotPoints(Pts, map, {0, 27}, Bar, True)
+            Assert.Equal(2, map.Overlays(1).Markers.Count)
+        End Using
+    End Sub
 End Class

@@ -109,14 +109,16 @@ Public Class TwoFileTests
     <Fact>
     Public Sub Open2DialogChecksBothFilesExist()
         Dim sMissing As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        ' The dialog stays open after each refusal, until Cancel.
         Using f As New frmPGT, m As New Modal(FillOpen2(sMissing, GeoFile(), True), Modal.Click("OK"),
-                                              FillOpen2(Path.GetFullPath("help/Sample_Phylip.txt"), sMissing, False), Modal.Click("Yes"), Modal.Click("OK"))
+                                              FillOpen2(Path.GetFullPath("help/Sample_Phylip.txt"), sMissing, False), Modal.Click("Yes"), Modal.Click("OK"),
+                                              Modal.Click("Cancel"))
             f.Show()
             f.mnuFileOpen2.PerformClick()
-            Assert.Contains("tree file " & sMissing & " does not exist", m.Seen.Last())
-            f.mnuFileOpen2.PerformClick()
-            Assert.Contains("OTU names in the tree file perfectly match", m.Seen(m.Seen.Count - 2))
-            Assert.Contains("data file " & sMissing & " does not exist", m.Seen.Last())
+            Assert.Contains("tree file " & sMissing & " does not exist", m.Seen(1))
+            Assert.Contains("OTU names in the tree file perfectly match", m.Seen(3))
+            Assert.Contains("data file " & sMissing & " does not exist", m.Seen(4))
+            Assert.Equal(6, m.Seen.Count)
             Assert.Empty(f.Controls.OfType(Of GMapControl).Single().Overlays)
         End Using
     End Sub
