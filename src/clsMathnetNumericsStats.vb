@@ -1589,6 +1589,17 @@ Friend Class clsMathnetNumericsStats
 
     End Function
     ''' <summary>
+    ''' Values of the quadratic b0 + b1·x + b2·x² at mX, from the three coefficients that
+    ''' Poly2_Model fits.
+    ''' </summary>
+    Private Function GetPred_Poly2(parameters() As Double) As Double()
+        Dim pred(mX.Count - 1) As Double
+        For i = 0 To mX.Count - 1
+            pred(i) = parameters(0) + parameters(1) * mX(i) + parameters(2) * mX(i) ^ 2
+        Next
+        Return pred
+    End Function
+    ''' <summary>
     ''' initGuess holds b0, b1, b2 for Poly2_Model. There is no Try here, so minimizer exceptions
     ''' reach the caller.
     ''' </summary>
@@ -1618,11 +1629,7 @@ Friend Class clsMathnetNumericsStats
         RSS = result.FunctionInfoAtMinimum.Value
         ParamList = result.MinimizingPoint.ToArray
         lnL = -X.Length / 2 * (Math.Log(RSS) + Math.Log(2 * Math.PI / X.Length) + 1)
-        ' Predictions of the fitted quadratic b0 + b1·x + b2·x².
-        ReDim Pred(X.Length - 1)
-        For i = 0 To X.Length - 1
-            Pred(i) = ParamList(0) + ParamList(1) * X(i) + ParamList(2) * X(i) ^ 2
-        Next
+        Pred = GetPred_Poly2(ParamList)
 
     End Sub
     ''' <summary>
@@ -1654,10 +1661,7 @@ Friend Class clsMathnetNumericsStats
         RSS = result.FunctionInfoAtMinimum.Value
         ParamList = result.MinimizingPoint.ToArray
         lnL = -X.Length / 2 * (Math.Log(RSS) + Math.Log(2 * Math.PI / X.Length) + 1)
-        ReDim Pred(X.Length - 1)
-        For i = 0 To X.Length - 1
-            Pred(i) = ParamList(0) + ParamList(1) * X(i) + ParamList(2) * X(i) ^ 2
-        Next
+        Pred = GetPred_Poly2(ParamList)
 
     End Sub
 
