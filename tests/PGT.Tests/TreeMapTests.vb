@@ -155,6 +155,9 @@ Public Class TreeMapTests
                 Assert.Contains(Enumerable.Range(0, bmp.Width).SelectMany(Function(x) Enumerable.Range(0, bmp.Height).Select(Function(y) bmp.GetPixel(x, y))), Function(c) c.R > 200 AndAlso c.G < 60 AndAlso c.B < 60)
             End Using
         End Using
+        ' Mono's file dialogs make thumbnails of the images in the folder they show, and can hang
+        ' as they close while doing so, so no image is left in the temp folder for later runs.
+        File.Delete(sFile)
     End Sub
 
     ''' <summary>
