@@ -676,13 +676,13 @@ Public Class frmPGT
         Dim FileToRead As String = ""
         Dim sTaxon(), s1 As String
         Dim sData As String = ""
-        Dim Longitude(), Latitude() As Double
+        Dim Latitude(), Longitude() As Double
         Dim GroupID(), OTUGroup() As Integer
         Dim sb As New System.Text.StringBuilder
         Dim PtsByGroup As List(Of PointLatLng)
         Dim i As Integer = 0
-        Dim GroupLongitude As Double = 0
         Dim GroupLatitude As Double = 0
+        Dim GroupLongitude As Double = 0
         Dim GroupArea(), SD_GroupArea() As Double
         Dim FirstTaxonInGroup(), LastTaxonInGroup() As String
         Dim MaxGroupSize As Integer
@@ -693,7 +693,7 @@ Public Class frmPGT
         Dim N_to_Use() As Integer = Nothing
         Dim RP As clsMathnetNumericsStats
 
-        If dlgDistributionArea.GetInputForDistributionArea(FileToRead, sTaxon, Longitude, Latitude, OTUGroup, bytMethod012, bSplitByGroup, sData, N_to_Use) = False Then Exit Sub
+        If dlgDistributionArea.GetInputForDistributionArea(FileToRead, sTaxon, Latitude, Longitude, OTUGroup, bytMethod012, bSplitByGroup, sData, N_to_Use) = False Then Exit Sub
 
         sbReady.Text = "Busy ..."
         sbFile.Text = FileToRead
@@ -706,18 +706,18 @@ Public Class frmPGT
             .Maximum = sTaxon.Length - 1
         End With
         For i = 0 To sTaxon.Length - 1
-            GroupLongitude = GroupLongitude + Longitude(i)
             GroupLatitude = GroupLatitude + Latitude(i)
-            PtLatLng = New PointLatLng(Longitude(i), Latitude(i))
+            GroupLongitude = GroupLongitude + Longitude(i)
+            PtLatLng = New PointLatLng(Latitude(i), Longitude(i))
             PointPGT.Add(PtLatLng)
             sbProgress.ProgressBar.Value = i
         Next i
         sbProgress.ProgressBar.Value = 0
-        GroupLongitude = GroupLongitude / sTaxon.Length
         GroupLatitude = GroupLatitude / sTaxon.Length
+        GroupLongitude = GroupLongitude / sTaxon.Length
         mPlotTree.PlotPoints(PointPGT, myMap, OTUGroup, sbProgress.ProgressBar, True)
         ' The map is centred on the mean of all points before any group polygons are drawn.
-        myMap.Position = New PointLatLng(GroupLongitude, GroupLatitude)
+        myMap.Position = New PointLatLng(GroupLatitude, GroupLongitude)
 
         ' With bSplitByGroup set, the whole point set is subsampled for each N in N_to_Use,
         ' NumSubSamples times each. result(0) fills the Area column and result(1) the SD_Area
@@ -962,13 +962,13 @@ Public Class frmPGT
         Dim FileToRead As String = ""
         Dim sTaxon(), s1 As String
         Dim sData As String = ""
-        Dim Longitude(), Latitude() As Double
+        Dim Latitude(), Longitude() As Double
         Dim GroupID(), OTUGroup() As Integer
         Dim sb As New System.Text.StringBuilder
         Dim PtsByGroup As List(Of PointLatLng)
         Dim i As Integer = 0
-        Dim GroupLongitude As Double = 0
         Dim GroupLatitude As Double = 0
+        Dim GroupLongitude As Double = 0
         Dim GroupNND(), SD_NND() As Double
         Dim FirstTaxonInGroup(), LastTaxonInGroup() As String
         Dim MaxGroupSize As Integer
@@ -978,7 +978,7 @@ Public Class frmPGT
         Dim N_to_Use() As Integer = Nothing
         Dim RP As clsMathnetNumericsStats
 
-        If dlgDistributionArea.GetInputForNND(FileToRead, sTaxon, Longitude, Latitude, OTUGroup, bSplitByGroup, sData, N_to_Use) = False Then Exit Sub
+        If dlgDistributionArea.GetInputForNND(FileToRead, sTaxon, Latitude, Longitude, OTUGroup, bSplitByGroup, sData, N_to_Use) = False Then Exit Sub
 
         sbReady.Text = "Busy ..."
         sbFile.Text = FileToRead
@@ -990,17 +990,17 @@ Public Class frmPGT
             .Maximum = sTaxon.Length - 1
         End With
         For i = 0 To sTaxon.Length - 1
-            GroupLongitude = GroupLongitude + Longitude(i)
             GroupLatitude = GroupLatitude + Latitude(i)
-            PtLatLng = New PointLatLng(Longitude(i), Latitude(i))
+            GroupLongitude = GroupLongitude + Longitude(i)
+            PtLatLng = New PointLatLng(Latitude(i), Longitude(i))
             PointPGT.Add(PtLatLng)
             sbProgress.ProgressBar.Value = i
         Next i
         sbProgress.ProgressBar.Value = 0
-        GroupLongitude = GroupLongitude / sTaxon.Length
         GroupLatitude = GroupLatitude / sTaxon.Length
+        GroupLongitude = GroupLongitude / sTaxon.Length
         mPlotTree.PlotPoints(PointPGT, myMap, OTUGroup, sbProgress.ProgressBar, True)
-        myMap.Position = New PointLatLng(GroupLongitude, GroupLatitude)
+        myMap.Position = New PointLatLng(GroupLatitude, GroupLongitude)
 
         ' With bSplitByGroup set, all points are subsampled for each N in N_to_Use. result(0)
         ' fills the NND column and result(1) the SD_NND column.
