@@ -42,7 +42,7 @@ Public Class frmPGT
     '*******************************************************************************
 
     Private Sub frmPGT_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim NumLine As Integer = 0
+        Dim EqualSignPos As Integer = 0
         Dim lineLst() As String
         Dim i As Integer
         Dim sFile As String
@@ -51,17 +51,17 @@ Public Class frmPGT
         If IO.File.Exists(sFile) Then
             lineLst = IO.File.ReadAllLines(sFile)
             For i = 0 To lineLst.Length - 1
-                NumLine = InStr(lineLst(i), "=")
+                EqualSignPos = InStr(lineLst(i), "=")
                 ' Each line is read as Key=Value. The key is the text before the first '=' and the
                 ' value is everything after it, so a value may itself contain '='. A line without
                 ' '=' has an empty key and is skipped.
-                Select Case Microsoft.VisualBasic.Left(lineLst(i), Math.Max(NumLine - 1, 0))
+                Select Case Microsoft.VisualBasic.Left(lineLst(i), Math.Max(EqualSignPos - 1, 0))
                     Case "SaveDir"
-                        mPGT.sSaveDir = Mid(lineLst(i), NumLine + 1)
+                        mPGT.sSaveDir = Mid(lineLst(i), EqualSignPos + 1)
                     Case "OpenDir"
-                        mPGT.sOpenDir = Mid(lineLst(i), NumLine + 1)
+                        mPGT.sOpenDir = Mid(lineLst(i), EqualSignPos + 1)
                     Case "NumRecentFile"
-                        mPGT.NumRecentFile = CInt(Mid(lineLst(i), NumLine + 1))
+                        mPGT.NumRecentFile = CInt(Mid(lineLst(i), EqualSignPos + 1))
                     Case "DragMouseButton"
 
                 End Select
@@ -436,7 +436,7 @@ Public Class frmPGT
 
     Private Sub TestToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TestToolStripMenuItem.Click
         Dim FromFileContent, s1, s1ErrString As String
-        Dim sCutoff As Double
+        Dim Cutoff As Double
         Dim sFileName As String
         s1 = ""
         s1ErrString = ""
@@ -446,8 +446,8 @@ Public Class frmPGT
 
         ' The test proceeds unless the user answers No.
         If Not (MsgBox("This is to test the effect of collapsing of short branches on visualization", MsgBoxStyle.YesNo) = MsgBoxResult.No) Then
-            sCutoff = Val(InputBox("Input cutoff", "Input", "0.0001"))
-            If mPhylogeny.ConsensusToMultifurcatePhyML(FromFileContent, sCutoff, s1, s1ErrString) Then
+            Cutoff = Val(InputBox("Input cutoff", "Input", "0.0001"))
+            If mPhylogeny.ConsensusToMultifurcatePhyML(FromFileContent, Cutoff, s1, s1ErrString) Then
                 frmTest.txtDisplay.Text = s1
                 frmTest.ShowDialog()
             Else
@@ -725,8 +725,8 @@ Public Class frmPGT
         If bSplitByGroup Then
             Dim NumSubSamples As Integer = 100
             Dim vAreaPerN(99) As Double
-            Dim vAreaLeft = New Double(N_to_Use.Length - 1) {}
-            Dim vAreaRight = New Double(N_to_Use.Length - 1) {}
+            Dim vAreaMean = New Double(N_to_Use.Length - 1) {}
+            Dim vAreaSD = New Double(N_to_Use.Length - 1) {}
             With sbProgress.ProgressBar
                 .Minimum = 0
                 .Maximum = N_to_Use.Length - 1
@@ -734,8 +734,8 @@ Public Class frmPGT
             Dim result() As Double
             For i = 0 To N_to_Use.Length - 1
                 result = mSpatialEcol.SubsampledConvexHullArea(PointPGT, N_to_Use(i), NumSubSamples)
-                vAreaLeft(i) = result(0)
-                vAreaRight(i) = result(1)
+                vAreaMean(i) = result(0)
+                vAreaSD(i) = result(1)
                 sbProgress.ProgressBar.Value = i
             Next
             sbProgress.ProgressBar.Value = 0
@@ -754,7 +754,7 @@ Public Class frmPGT
             sb.AppendLine("The input has " & sTaxon.Length & " geographic points. " & "Subsamples were taken for each specified N with " & NumSubSamples & " repeats. " & "Mean and standard deviation (STD) were in the output.")
             sb.AppendLine("GroupN                Area           SD_Area")
             For i = 0 To N_to_Use.Length - 1
-                sb.AppendLine(mStrUtil.NFInt(N_to_Use(i), 6) & mStrUtil.NF(vAreaLeft(i), 20, 4) & mStrUtil.NF(vAreaRight(i), 20, 4))
+                sb.AppendLine(mStrUtil.NFInt(N_to_Use(i), 6) & mStrUtil.NF(vAreaMean(i), 20, 4) & mStrUtil.NF(vAreaSD(i), 20, 4))
             Next i
         Else
             Dim NumCPA As Integer
@@ -1007,8 +1007,8 @@ Public Class frmPGT
         If bSplitByGroup Then
             Dim NumSubSamples As Integer = 100
             Dim vAreaPerN(99) As Double
-            Dim vNNDLeft = New Double(N_to_Use.Length - 1) {}
-            Dim vNNDRight = New Double(N_to_Use.Length - 1) {}
+            Dim vNNDMean = New Double(N_to_Use.Length - 1) {}
+            Dim vNNDSD = New Double(N_to_Use.Length - 1) {}
             With sbProgress.ProgressBar
                 .Minimum = 0
                 .Maximum = N_to_Use.Length - 1
@@ -1016,8 +1016,8 @@ Public Class frmPGT
             Dim result() As Double
             For i = 0 To N_to_Use.Length - 1
                 result = mSpatialEcol.SubsampledNND(PointPGT, N_to_Use(i), NumSubSamples, sbProgress.ProgressBar)
-                vNNDLeft(i) = result(0)
-                vNNDRight(i) = result(1)
+                vNNDMean(i) = result(0)
+                vNNDSD(i) = result(1)
                 sbProgress.ProgressBar.Value = i
             Next
             sbProgress.ProgressBar.Value = 0
@@ -1027,7 +1027,7 @@ Public Class frmPGT
             sb.AppendLine("The input has " & sTaxon.Length & " geographic points. " & "Subsamples were taken for each specified N with " & NumSubSamples & " repeats. " & "Mean and standard deviation (STD) were in the output.")
             sb.AppendLine("GroupN                 NND            SD_NND")
             For i = 0 To N_to_Use.Length - 1
-                sb.AppendLine(mStrUtil.NFInt(N_to_Use(i), 6) & mStrUtil.NF(vNNDLeft(i), 20, 4) & mStrUtil.NF(vNNDRight(i), 20, 4))
+                sb.AppendLine(mStrUtil.NFInt(N_to_Use(i), 6) & mStrUtil.NF(vNNDMean(i), 20, 4) & mStrUtil.NF(vNNDSD(i), 20, 4))
             Next i
         Else
             Dim NumCPA As Integer
