@@ -184,10 +184,9 @@ Public Class frmPGT
     ''' </summary>
     Private Sub Process_the_rest_of_PGT_file(ByVal LineArray() As String, ByVal sTree As String, ByVal UppInd As Integer)
         Dim PhenotypeMatrix() As String = {}  'just to see whether the matrix format is 012 or original PGT format
-        Dim NTr, L1 As Integer
+        Dim NTr As Integer
         Dim i As Integer
         Dim Lng_Mean, Lat_Mean, Lat2_Mean, Lng2_Mean As Double
-        Dim Lng_SD, Lat_SD As Double    'sample standard deviation
         Dim Lng_Var, Lat_Var As Double  'sample variances
         Dim NOTU As Integer
         Dim sOffendingName As String
@@ -285,9 +284,9 @@ Public Class frmPGT
 
         ' '<' and '>' rotate the map by one degree per key press.
         If KeyCharPressed = "<" Then
-            myMap.Bearing = CSng(myMap.Bearing - 1)
+            myMap.Bearing = myMap.Bearing - 1
         ElseIf KeyCharPressed = ">" Then
-            myMap.Bearing = CSng(myMap.Bearing + 1)
+            myMap.Bearing = myMap.Bearing + 1
         End If
     End Sub
     Private Sub myMap_MouseWheel(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles myMap.MouseWheel
@@ -521,9 +520,8 @@ Public Class frmPGT
     ''' </summary>
     Private Sub mnuFileOpen2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileOpen2.Click
         Dim sTreeFile, sLocFile, sTreeFromFile, sLocFromFile, s1, sTree, s1ErrString As String
-        Dim i, j, UppInd, PrevIndex As Integer
+        Dim i As Integer
         Dim Uppi, NStrip As Integer
-        Dim L1 As Integer
         Dim sLineEnd As String
         Dim TreeStartInd As Integer
         Dim LineArray() As String
@@ -543,8 +541,6 @@ Public Class frmPGT
         i = 0
         NStrip = 0
         TreeStartInd = 0
-        UppInd = 0
-        PrevIndex = 0
         sTree = ""
         sTreeFromFile = File.ReadAllText(sTreeFile)
         s1ErrString = ""
@@ -724,7 +720,6 @@ Public Class frmPGT
         ' column.
         If bSplitByGroup Then
             Dim NumSubSamples As Integer = 100
-            Dim vAreaPerN(99) As Double
             Dim vAreaMean = New Double(N_to_Use.Length - 1) {}
             Dim vAreaSD = New Double(N_to_Use.Length - 1) {}
             With sbProgress.ProgressBar
@@ -929,7 +924,7 @@ Public Class frmPGT
                         ' subsets for different N are not nested. Repeated runs give different
                         ' areas.
                         Dim PointsLatLng_I As List(Of PointLatLng) = (From p In Points Order By Guid.NewGuid() Take Ni).ToList
-                        GroupAreaArray(ArrayCounter) = (mSpatialEcol.ConvexHullArea(PointsLatLng_I))
+                        GroupAreaArray(ArrayCounter) = mSpatialEcol.ConvexHullArea(PointsLatLng_I)
                         ArrayCounter = ArrayCounter + 1
                     Next
                     'Now call the function FitMichaelisMenten to calculate Y, the distribution area
@@ -976,7 +971,6 @@ Public Class frmPGT
         Dim PointPGT As List(Of PointLatLng)
         Dim PtLatLng As PointLatLng
         Dim N_to_Use() As Integer = Nothing
-        Dim RP As clsMathnetNumericsStats
 
         If dlgDistributionArea.GetInputForNND(FileToRead, sTaxon, Latitude, Longitude, OTUGroup, bSplitByGroup, sData, N_to_Use) = False Then Exit Sub
 
@@ -1006,7 +1000,6 @@ Public Class frmPGT
         ' fills the NND column and result(1) the SD_NND column.
         If bSplitByGroup Then
             Dim NumSubSamples As Integer = 100
-            Dim vAreaPerN(99) As Double
             Dim vNNDMean = New Double(N_to_Use.Length - 1) {}
             Dim vNNDSD = New Double(N_to_Use.Length - 1) {}
             With sbProgress.ProgressBar
@@ -1035,7 +1028,6 @@ Public Class frmPGT
             Dim GroupInd_CC As Integer
             Dim GroupStartInd_CC As Integer
 
-            RP = New clsMathnetNumericsStats
             ' At least 3 points per closed group means n/3 slots plus one cover every group index.
             ' For example, 9 points give arrays 0..3 and at most 3 groups.
             NumCPA = CInt(sTaxon.Length / 3)
@@ -1135,8 +1127,6 @@ Public Class frmPGT
     End Sub
 
     Private Sub myMap_Scroll(sender As Object, e As ScrollEventArgs) Handles myMap.Scroll
-        Dim tmp = e.OldValue
-        Dim zoom = e.NewValue
     End Sub
 
     ''' <summary>
@@ -1145,8 +1135,6 @@ Public Class frmPGT
     Private Async Sub mnuToolsLoc2LatLng_Click(sender As Object, e As EventArgs) Handles mnuToolsLoc2LatLng.Click
         Dim sLoc As String = InputBox("Enter location", "Input", "Ottawa,Canada")
         Dim result = Await mPGT.GetLatLngFromCityAsync(sLoc)
-
-        Dim output = result
-        MsgBox(output.ToString, MsgBoxStyle.Information, "Output")
+        MsgBox(result.ToString, MsgBoxStyle.Information, "Output")
     End Sub
 End Class
