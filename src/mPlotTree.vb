@@ -416,8 +416,6 @@ Module mPlotTree
         Next
         inMap.Overlays.Add(MarkersOverlay)
 
-        Dim InNode As New MyNode
-
         'Now plot the routes
         mRoutePoints = New List(Of PointLatLng)
         ' GetCoord must run first, because AddRoutePoint only reads the positions it stores on the
@@ -428,7 +426,7 @@ Module mPlotTree
         ' One polyline holds the whole tree, and its point order comes from AddRoutePoint's
         ' retracing walk.
         Dim Route As New GMapRoute(mRoutePoints, "Tree")
-        Route.Stroke = New Pen(Color.Red, CInt(RouteWidth))
+        Route.Stroke = New Pen(Color.Red, RouteWidth)
 
         Dim RouteOverlay As New GMapOverlay("Trees")
         RouteOverlay.Routes.Add(Route)
@@ -445,7 +443,6 @@ Module mPlotTree
                                      MarkerTypeInd() As Integer,
                                      Optional bCustomMarker As Boolean = True) As Boolean
 
-        Dim RoutePen As New Pen(Color.Red, 10)
         Dim MarkersOverlay As New GMapOverlay("markers")
 
         If bCustomMarker OrElse Not mMarkerInitialized Then
@@ -478,7 +475,6 @@ Module mPlotTree
     Public Function PlotPoints(ByVal Points As List(Of PointLatLng), inMap As GMapControl,
                                ByVal MarkerTypeInd() As Integer, ProgressBar1 As ProgressBar,
                                Optional bCustomMarker As Boolean = True) As Boolean
-        Dim RoutePen As New Pen(Color.Red, 10)
         Dim MarkersOverlay As New GMapOverlay("markers")
 
         If bCustomMarker OrElse Not mMarkerInitialized Then
@@ -617,7 +613,6 @@ Module mPlotTree
         inMap.Zoom = 6
 
         'Now plot the routes
-        Dim InNode As New MyNode
         mRoutePoints = New List(Of PointLatLng)
 
         ' This reuses the tree from the last PlotPGT call. PlotPGT must have run first, and the
@@ -626,7 +621,7 @@ Module mPlotTree
         AddRoutePoint(mRootNode)
 
         Dim Route As New GMapRoute(mRoutePoints, "Tree")
-        Route.Stroke = New Pen(Color.Red, CInt(RouteWidth))
+        Route.Stroke = New Pen(Color.Red, RouteWidth)
 
         Dim RouteOverlay As New GMapOverlay("Trees")
         RouteOverlay.Routes.Add(Route)
@@ -744,7 +739,7 @@ Module mPlotTree
 
         Dim BranchPen As Pen
         Dim Route As New GMapRoute(mRoutePoints, "Tree")
-        BranchPen = New Pen(BranchColor, CInt(RouteWidth))
+        BranchPen = New Pen(BranchColor, RouteWidth)
         Route.Stroke = BranchPen
 
         mTreeOverlay.Routes.Add(Route)
@@ -799,13 +794,7 @@ Module mPlotTree
 
     Private Sub AddRoutePointVertical(ByVal InNode As MyNode)
         Dim pntLatLng As PointLatLng
-        Static Counter As Integer = 0
-
-        Dim ParentLat As Double
         Dim mLat As Double
-        ParentLat = InNode.Lat
-
-        Dim ParentBootstrapVal = InNode.BootstrapVal
 
         For Each mNode In InNode.Children
             pntLatLng = New PointLatLng(InNode.Lat, InNode.Lng)
@@ -841,23 +830,15 @@ Module mPlotTree
     ''' </summary>
     Private Sub AddRoutePointVerticalNew(ByVal InNode As MyNode, ByRef NonBranchOverlay As GMapOverlay, ByVal NonBranchColor As Color, ByVal RouteWidth As Single)
         Dim pntLatLng As PointLatLng
-        Dim nLat As Double
         ' This is static, so the counter keeps rising across all calls and every connector route
         ' gets a distinct name.
-        Static inWidth As Integer = 0
+        Static RouteNum As Integer = 0
 
-        Dim ParentLat As Double
         Dim mLat As Double
         Dim mLineNew As PointLatLng
         Dim mLatLineNew As PointLatLng
         Dim Route As GMapRoute
         Dim inPen As Pen
-
-        nLat = 0
-
-        ParentLat = InNode.Lat
-
-        Dim ParentBootstrapVal = InNode.BootstrapVal
 
         For Each mNode In InNode.Children
             mLineNew = New PointLatLng(InNode.Lat, InNode.Lng)
@@ -871,8 +852,8 @@ Module mPlotTree
 
             ' Each connector also becomes its own two-point route in the non-branch colour,
             ' because the single tree polyline has one pen for its whole length.
-            Route = New GMapRoute(CStr("Route" & inWidth))
-            inWidth += 1
+            Route = New GMapRoute("Route" & RouteNum)
+            RouteNum += 1
             Route.Points.Add(mLineNew)
             Route.Points.Add(mLatLineNew)
             inPen = New Pen(NonBranchColor, RouteWidth)
