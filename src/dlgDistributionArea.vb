@@ -125,11 +125,11 @@ Public Class dlgDistributionArea
     End Sub
 
     Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
-        Dim i, nRow As Integer, j1 As Integer, sParts() As String
+        Dim i, nRow As Integer, sParts() As String
         Dim nData As Integer
         Dim fields() As Integer = {0, 1, 2, 3}
         Dim nFields As Integer = 4
-        Dim nFileCount As Integer
+        Dim nSubsampleN As Integer
         Dim StartRow As Integer
         Dim sSeparator As String
 
@@ -154,13 +154,11 @@ Public Class dlgDistributionArea
             sParts = Rows(0).Split(sSeparator)
         Else
             sSeparator = " "
-            ' i is still 0 here, so this parses the first row, the same row the comma and tab
-            ' branches split.
-            mStrUtil.LineParser3(Rows(i), nFields, sParts, " ")
+            mStrUtil.LineParser3(Rows(0), nFields, sParts, " ")
         End If
 
         If sParts.Length < 4 Then
-            ' VerifyFieldSeparator can rewrite sSeparator through ByRef, and the test at 590 then
+            ' VerifyFieldSeparator can rewrite sSeparator through ByRef, and the test below then
             ' picks the parsing branch for the corrected separator.
             If Not VerifyFieldSeparator(sSeparator, Rows(0)) Then
                 MsgBox("Please check your input file to verify the fields/columns are separated by comma, tab or space.", vbInformation)
@@ -210,12 +208,10 @@ Public Class dlgDistributionArea
                     ' parsed as data.
                     If Strings.Left(Rows(nRow), 1) <> "#" AndAlso Trim(Rows(nRow)) <> "" Then
                         mStrUtil.LineParser3(Rows(nRow), nFields, sParts, " ")
-                        For j1 = 0 To 3
-                            mTaxon(nData) = sParts(fields(0))
-                            mLat(nData) = CDbl(sParts(fields(1)))
-                            mLng(nData) = CDbl(sParts(fields(2)))
-                            mGroupID(nData) = CDbl(sParts(fields(3)))
-                        Next j1
+                        mTaxon(nData) = sParts(fields(0))
+                        mLat(nData) = CDbl(sParts(fields(1)))
+                        mLng(nData) = CDbl(sParts(fields(2)))
+                        mGroupID(nData) = CDbl(sParts(fields(3)))
                         nData = nData + 1
                     End If
                 Next nRow
@@ -223,12 +219,10 @@ Public Class dlgDistributionArea
                 For nRow = StartRow To nRows
                     If Strings.Left(Rows(nRow), 1) <> "#" AndAlso Trim(Rows(nRow)) <> "" Then
                         sParts = Rows(nRow).Split(sSeparator)
-                        For j1 = 0 To 3
-                            mTaxon(nData) = sParts(fields(0))
-                            mLat(nData) = CDbl(sParts(fields(1)))
-                            mLng(nData) = CDbl(sParts(fields(2)))
-                            mGroupID(nData) = CDbl(sParts(fields(3)))
-                        Next j1
+                        mTaxon(nData) = sParts(fields(0))
+                        mLat(nData) = CDbl(sParts(fields(1)))
+                        mLng(nData) = CDbl(sParts(fields(2)))
+                        mGroupID(nData) = CDbl(sParts(fields(3)))
                         nData = nData + 1
                     End If
                 Next nRow
@@ -250,9 +244,9 @@ Public Class dlgDistributionArea
         If mSubsample Then
             ' Each subsample size must not exceed the number of parsed points. With "12, 13, 40"
             ' and 30 points, the 3rd value is rejected.
-            mStrUtil.LineParser3(txtSubsampleN.Text, nFileCount, sParts, ",")
-            ReDim mSubsampleN(nFileCount - 1)
-            For i = 0 To nFileCount - 1
+            mStrUtil.LineParser3(txtSubsampleN.Text, nSubsampleN, sParts, ",")
+            ReDim mSubsampleN(nSubsampleN - 1)
+            For i = 0 To nSubsampleN - 1
                 mSubsampleN(i) = CInt(sParts(i))
                 If mSubsampleN(i) > nData Then
                     MsgBox("Your input file has " & nData & " points, but the " & IIf(i = 0, "1st", IIf(i = 1, "2nd", IIf(i = 2, "3rd", CStr(i + 1) & "th"))) & " number > " & nData, vbInformation)
