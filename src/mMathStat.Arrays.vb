@@ -400,7 +400,7 @@ Partial Module mMathStat
         '**
         Dim I As Short
         Dim J As Short
-        Dim NumCheck103 As Integer
+        Dim StartVal As Integer
 
         NumGroup = 0
         Dim WinSpan As Short = WinSize - 1
@@ -408,12 +408,12 @@ Partial Module mMathStat
         ' before the trim below.
         For I = 0 To Count - 1
             J = 0
-            NumCheck103 = SortedID(I)
+            StartVal = SortedID(I)
             ' OrElse stops the test before SortedID(Count) would be read past the end.
             Do
                 J = J + 1
                 I = I + 1
-            Loop Until I > Count - 1 OrElse NumCheck103 < SortedID(I) - WinSpan
+            Loop Until I > Count - 1 OrElse StartVal < SortedID(I) - WinSpan
             If J > NumGroup Then
                 NumGroup = J           'always change num of group to max difference
             End If
@@ -551,7 +551,7 @@ Partial Module mMathStat
         Dim MaxVal As Integer
         Dim J As Integer
         Dim I As Integer
-        Dim VecZ As Integer
+        Dim MaxSum As Integer
         Dim TempSum As Integer
 
         MaxVal = Count - WinSize
@@ -560,13 +560,13 @@ Partial Module mMathStat
             For I = J To J + WinSize - 1
                 TempSum = TempSum + VecA(I)
             Next I
-            If TempSum > VecZ Then
-                VecZ = TempSum
+            If TempSum > MaxSum Then
+                MaxSum = TempSum
             End If
             Freq(TempSum) = Freq(TempSum) + 1
         Next J
-        ' VecZ starts at 0, so with no blocks NumGroup is 1.
-        NumGroup = VecZ + 1
+        ' MaxSum starts at 0, so with no blocks NumGroup is 1.
+        NumGroup = MaxSum + 1
 
     End Sub
     ''' <summary>

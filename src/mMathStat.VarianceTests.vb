@@ -22,7 +22,7 @@ Partial Module mMathStat
         '   issue;and may just enter varitances in arbitrary order.
         Dim J As Integer
         Dim VRatio, Prob As Double
-        Dim VMax As Double
+        Dim VMin As Double
         Dim TheTests As String
         Dim linewidth As Integer
         Dim linewidth1 As Integer
@@ -35,14 +35,13 @@ Partial Module mMathStat
         If varArray(0) > varArray(1) Then
             VRatio = varArray(0) / varArray(1)
             Prob = FArea(DFArray(0), DFArray(1), VRatio)
-            ' VMax holds the smaller variance here; it is the F denominator used in the table
-            ' loop.
-            VMax = varArray(1)
+            ' VMin is the F denominator used in the table loop.
+            VMin = varArray(1)
             Best = 1
         Else
             VRatio = varArray(1) / varArray(0)
             Prob = FArea(DFArray(1), DFArray(0), VRatio)
-            VMax = varArray(0)
+            VMin = varArray(0)
             Best = 0
         End If
 
@@ -52,7 +51,7 @@ Partial Module mMathStat
 
         ' When the smaller variance is not positive, F has no finite value, so only the variances
         ' are listed.
-        If VMax > 0 Then
+        If VMin > 0 Then
             If OptArray Is Nothing Then
                 sOutStr = sOutStr & FmtStr(sVarArrayHeadingMax7, 7) & "   Variance          F       ProbF" & vbCrLf
                 ' Row widths are the fixed field widths plus 2 for vbCrLf: 7+11+11+12+2 = 43 for a
@@ -69,7 +68,7 @@ Partial Module mMathStat
                         height1 = height1 + linewidth1
                     Else
                         ' Numerator DF comes from row J and denominator DF from the Best row.
-                        VRatio = varArray(J) / VMax
+                        VRatio = varArray(J) / VMin
                         Prob = FArea(DFArray(J), DFArray(Best), VRatio)
                         Mid(TheTests, height1) = FmtStr(J + 1, 7) & NF(varArray(J), 11, 5) & NF(VRatio, 11, 3) & NF(Prob, 12, 5) & vbCrLf
                         height1 = height1 + linewidth
@@ -87,7 +86,7 @@ Partial Module mMathStat
                         Mid(TheTests, height1) = FmtStr(J + 1, 7) & NF(OptArray(J), 14, 5) & NF(varArray(J), 11, 5) & "  <--Best-fit" & vbCrLf
                         height1 = height1 + linewidth1
                     Else
-                        VRatio = varArray(J) / VMax
+                        VRatio = varArray(J) / VMin
                         Prob = FArea(DFArray(J), DFArray(Best), VRatio)
                         Mid(TheTests, height1) = FmtStr(J + 1, 7) & NF(OptArray(J), 14, 5) & NF(varArray(J), 11, 5) & NF(VRatio, 11, 3) & NF(Prob, 12, 5) & vbCrLf
                         height1 = height1 + linewidth
@@ -142,14 +141,14 @@ Partial Module mMathStat
         '   DFArray contains DF of Sum of Squres for variances
         '   ArraySize = number of variances involved
 
-        Dim MaxVal As Double
+        Dim MinVar As Double
         Dim Best As Integer
 
         Dim i As Integer
         Dim N, DFError As Integer
         Dim sOutStrB, sOutStrA As String
-        Dim varAlnVar, DFAlnVar As Double
-        Dim ProB, ProbF, FRatio, Varnume, SumL, sumx, X, C, ChiSqdValue, Numer As Double
+        Dim SumDFVar, DFAlnVar As Double
+        Dim ProB, ProbF, FRatio, PooledVar, SumL, sumx, X, C, ChiSqdValue, Numer As Double
         Dim lnVar() As Double
         Dim linewidth As Integer
         Dim linewidth1 As Integer
@@ -167,15 +166,15 @@ Partial Module mMathStat
             DFAlnVar = DFArray(i)
             Numer = Numer + DFAlnVar * lnVar(i)
             sumx = sumx + 1 / DFAlnVar
-            varAlnVar = varAlnVar + varArray(i) * DFAlnVar
-            ' N is the total DF, so varAlnVar / N is the DF-weighted pooled variance.
+            SumDFVar = SumDFVar + varArray(i) * DFAlnVar
+            ' N is the total DF, so SumDFVar / N is the DF-weighted pooled variance.
             N = N + DFArray(i)
         Next
 
-        Varnume = varAlnVar / N
+        PooledVar = SumDFVar / N
         ' Example: variances 4 and 1, each with DF 10, give pooled = 50/20 = 2.5 and SumL = 20 ln
         ' 2.5 - 10 ln 4 = 18.326 - 13.863 = 4.463.
-        SumL = Math.Log(Varnume) * N - Numer
+        SumL = Math.Log(PooledVar) * N - Numer
         ' This is the correction factor. "/" is floating-point division in VB, so 1/(3*(k-1)) is
         ' not truncated. For the example below: 1 + (0.1 + 0.1 - 0.05)/3 = 1.05, giving chi-square
         ' 4.463/1.05 = 4.250 on 1 DF.
@@ -217,16 +216,16 @@ Partial Module mMathStat
         sOutStr = sOutStr & "multiple comparisons,and have been adjusted for experimentwise" & vbCrLf
         sOutStr = sOutStr & "error rate." & CRCR
 
-        ' MaxVal is the F denominator for every other row and DFError is its DF. The row at Best
+        ' MinVar is the F denominator for every other row and DFError is its DF. The row at Best
         ' is printed without a test.
-        MaxVal = MinValueDbl(varArray, ArraySize, Best)
+        MinVar = MinValueDbl(varArray, ArraySize, Best)
         DFError = DFArray(Best)
 
         sOutStr = sOutStr & "Part I:" & vbCrLf
         sOutStr = sOutStr & "===================================================================" & vbCrLf
         'Perform individual tests
         'Caluculate F ratios
-        If MaxVal > 0 Then
+        If MinVar > 0 Then
             If OptArray Is Nothing Then
                 sOutStr = sOutStr & FmtStr(sVarArrayHeadingMax7, 7) & "   Variance          F       ProbF" & vbCrLf
                 ' The names are swapped relative to CompareTwoVar: here linewidth1 is a rated row
@@ -240,7 +239,7 @@ Partial Module mMathStat
                         Mid(sOutStrA, height1) = FmtStr(i + 1, 7) & NF(varArray(i), 11, 5) & "  <--Best-fit" & vbCrLf
                         height1 = height1 + linewidth
                     Else
-                        FRatio = varArray(i) / MaxVal
+                        FRatio = varArray(i) / MinVar
                         ProbF = FArea(DFArray(i), DFError, FRatio)
                         Mid(sOutStrA, height1) = FmtStr(i + 1, 7) & NF(varArray(i), 11, 5) & NF(FRatio, 11, 3) & NF(ProbF, 12, 5) & vbCrLf
                         height1 = height1 + linewidth1
@@ -257,7 +256,7 @@ Partial Module mMathStat
                         Mid(sOutStrA, height1) = FmtStr(i + 1, 7) & NF(OptArray(i), 14, 5) & NF(varArray(i), 11, 5) & "  <--Best-fit" & vbCrLf
                         height1 = height1 + linewidth
                     Else
-                        FRatio = varArray(i) / MaxVal
+                        FRatio = varArray(i) / MinVar
                         ProbF = FArea(DFArray(i), DFError, FRatio)
                         Mid(sOutStrA, height1) = FmtStr(i + 1, 7) & NF(OptArray(i), 14, 5) & NF(varArray(i), 11, 5) & NF(FRatio, 11, 3) & NF(ProbF, 12, 5) & vbCrLf
                         height1 = height1 + linewidth1

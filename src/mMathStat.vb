@@ -39,7 +39,7 @@ Partial Module mMathStat
     Public Function Correl(ByRef NumArray1() As Double, ByRef NumArray2() As Double, ByVal N As Long) As Double
         Dim i As Integer
         Dim Numerator, Denom1, Denom2 As Double
-        Dim Mean1, Mean2, Power21, Power22 As Double
+        Dim SumX, SumY, Power21, Power22 As Double
 
 
         If N < 2 Then
@@ -47,23 +47,22 @@ Partial Module mMathStat
             MsgBox("Correl:" + vbCrLf + "The two input arrays each has fewer than 2 elements. Impossible to caculate correlation coeffient.", vbAbortRetryIgnore, "Error!")
             Correl = 0
         Else
-            ' Mean1 and Mean2 hold running sums here, not means. The one-pass forms give, for x =
-            ' 1,2,3 and y = 2,4,6, a numerator of 28 - 6 * 12 / 3 = 4 over Sqrt(2 * 8), which is
-            ' 1.
+            ' The one-pass forms give, for x = 1,2,3 and y = 2,4,6, a numerator of 28 - 6 * 12 / 3
+            ' = 4 over Sqrt(2 * 8), which is 1.
             For i = 0 To N - 1
-                Mean1 = Mean1 + NumArray1(i)
-                Mean2 = Mean2 + NumArray2(i)
+                SumX = SumX + NumArray1(i)
+                SumY = SumY + NumArray2(i)
                 Power21 = Power21 + NumArray1(i) ^ 2
                 Power22 = Power22 + NumArray2(i) ^ 2
                 Numerator = Numerator + NumArray1(i) * NumArray2(i)
             Next i
-            Numerator = Numerator - Mean1 * Mean2 / N
+            Numerator = Numerator - SumX * SumY / N
             ' Returning 0 on a zero numerator also avoids 0 / 0 when one array is constant.
             If Numerator = 0 Then
                 Correl = 0
             Else
-                Denom1 = Power21 - Mean1 ^ 2 / N
-                Denom2 = Power22 - Mean2 ^ 2 / N
+                Denom1 = Power21 - SumX ^ 2 / N
+                Denom2 = Power22 - SumY ^ 2 / N
                 Correl = Numerator / Sqrt(Denom1 * Denom2)
             End If
         End If
@@ -71,25 +70,25 @@ Partial Module mMathStat
     Public Function AutoCorrel(ByRef NumArray() As Double, ByVal N As Long, ByVal Lag As Long) As Double
         Dim i As Integer
         Dim Numerator, Denom1, Denom2 As Double
-        Dim Mean1, Mean2, Power21, Power22 As Double
+        Dim SumX, SumY, Power21, Power22 As Double
 
         ' Pairs element i with element i + Lag, so N - Lag pairs are used. Each side keeps its own
         ' sum and square sum, which makes this the Pearson correlation of the two overlapping
         ' segments. Lag must be below N, or the divisor N - Lag is zero or negative. Example:
         ' 1,2,3,4 with Lag 1 pairs (1,2),(2,3),(3,4) and returns 1.
         For i = 0 To N - Lag - 1
-            Mean1 = Mean1 + NumArray(i)
-            Mean2 = Mean2 + NumArray(i + Lag)
+            SumX = SumX + NumArray(i)
+            SumY = SumY + NumArray(i + Lag)
             Power21 = Power21 + NumArray(i) ^ 2
             Power22 = Power22 + NumArray(i + Lag) ^ 2
             Numerator = Numerator + NumArray(i) * NumArray(i + Lag)
         Next i
-        Numerator = Numerator - Mean1 * Mean2 / (N - Lag)
+        Numerator = Numerator - SumX * SumY / (N - Lag)
         If Numerator = 0 Then
             AutoCorrel = 0
         Else
-            Denom1 = Power21 - Mean1 ^ 2 / (N - Lag)
-            Denom2 = Power22 - Mean2 ^ 2 / (N - Lag)
+            Denom1 = Power21 - SumX ^ 2 / (N - Lag)
+            Denom2 = Power22 - SumY ^ 2 / (N - Lag)
             AutoCorrel = Numerator / Sqrt(Denom1 * Denom2)
         End If
     End Function
@@ -234,8 +233,8 @@ Partial Module mMathStat
     Public Function CrossProduct(ByRef NumArray1() As Double, ByRef NumArray2() As Double, ByVal N As Integer) As Double
         Dim i As Integer
         Dim SumXY As Double
-        Dim Mean1 As Double
-        Dim Mean2 As Double
+        Dim SumX As Double
+        Dim SumY As Double
 
         If N < 2 Then
             If MsgBox("CrossProduct:" + vbCrLf + "the two input arrays each has <2 elements. Impossible to caculate crossproduct.", vbAbortRetryIgnore, "Error!") = vbIgnore Then
@@ -248,13 +247,13 @@ Partial Module mMathStat
             End If
         Else
             For i = 0 To N - 1
-                Mean1 = Mean1 + NumArray1(i)
-                Mean2 = Mean2 + NumArray2(i)
+                SumX = SumX + NumArray1(i)
+                SumY = SumY + NumArray2(i)
                 SumXY = SumXY + NumArray1(i) * NumArray2(i)
             Next i
             ' Returns the centred cross product sum, not divided by N; x = 1,2,3 and y = 2,4,6
             ' give 28 - 6 * 12 / 3 = 4.
-            CrossProduct = SumXY - Mean1 * Mean2 / N
+            CrossProduct = SumXY - SumX * SumY / N
         End If
     End Function
     Public Function CorrelWithMissing(ByRef DataMatVarInCol(,) As Double, ByVal NumRow As Integer, ByVal NumCol As Integer, ByVal Col1 As Integer, ByVal Col2 As Integer, ByVal MissingVal As Double) As Double
@@ -307,7 +306,7 @@ Partial Module mMathStat
         Dim SumXY, Sum1X, Sum1Y, SumX2, SumY2 As Double
         Dim NX As Long
         Dim p1, p2, p3 As Double
-        Dim bJhalt As Boolean
+        Dim bDegenerate As Boolean
         Dim u As Double
 
         For i = 1 To NumCol - 1
@@ -329,20 +328,20 @@ Partial Module mMathStat
                     End If
                 Next k
                 p1 = NX * SumXY - Sum1X * Sum1Y
-                bJhalt = False
+                bDegenerate = False
                 u = NX * SumX2 - Sum1X * Sum1X
                 ' A zero or negative spread in either column marks the pair as degenerate. The
                 ' test also catches small negative results from rounding, so Sqrt never sees a
                 ' negative value.
                 If u <= 0 Then
-                    bJhalt = True
+                    bDegenerate = True
                 Else
                     p2 = Sqrt(u)
                 End If
-                If Not bJhalt Then
+                If Not bDegenerate Then
                     u = NX * SumY2 - Sum1Y * Sum1Y
                     If u <= 0 Then
-                        bJhalt = True
+                        bDegenerate = True
                     Else
                         p3 = Sqrt(u)
                     End If
@@ -350,7 +349,7 @@ Partial Module mMathStat
                 ' Degenerate pairs get a fixed correlation of 0.0000001 and a zero slope. The
                 ' intercept falls back to the mean of column j, or to 5 when no row has both
                 ' values.
-                If bJhalt Then
+                If bDegenerate Then
                     CorrMat(i, j) = 0.0000001
                     Slope(i, j) = 0
                     If NX = 0 Then
@@ -553,9 +552,6 @@ Partial Module mMathStat
                         CPMat(i, j) = CPMat(i, j) + (InMat(i, k) - OutMultMean(i)) * (InMat(j, k) - OutMultMean(j))
                     Next k
                 Next j
-            Next i
-            For i = 0 To NumVar - 1
-                OutMultMean(i) = OutMultMean(i)
             Next i
         End If
         Return True
