@@ -6,7 +6,7 @@ Partial Module XuSortRank
     ''' sorts make.
     ''' </summary>
     Public Sub Sort3Array2Criteria(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, N As Integer)
-        Dim i, j, k1, k2, Nk As Integer
+        Dim i, k1, k2, Nk As Integer
         Dim TempArrayA, TempArray2 As Object
 
         'Primary sort.
@@ -77,7 +77,7 @@ Partial Module XuSortRank
     ''' the secondary sort.
     ''' </summary>
     Public Sub Sort4Array2Criteria(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByRef Array4 As Object, N As Integer)
-        Dim i, j, k1, k2, Nk As Integer
+        Dim i, k1, k2, Nk As Integer
         Dim TempArrayA, TempArray2, TempArray3 As Object
 
         'Primary sort.
@@ -144,7 +144,7 @@ Partial Module XuSortRank
     ''' secondary sort.
     ''' </summary>
     Public Sub Sort5Array2Criteria(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByRef Array4 As Object, ByRef Array5 As Object, N As Integer)
-        Dim i, j, k1, k2, Nk As Integer
+        Dim i, k1, k2, Nk As Integer
         Dim TempArrayA, TempArray2, TempArray3, TempArray4 As Object
 
         'Primary sort.
@@ -217,7 +217,7 @@ Partial Module XuSortRank
     ''' secondary sort.
     ''' </summary>
     Public Sub Sort6Array2Criteria(ByRef Array1 As Object, ByRef Array2 As Object, ByRef Array3 As Object, ByRef Array4 As Object, ByRef Array5 As Object, ByRef Array6 As Object, N As Integer)
-        Dim i, j, k1, k2, Nk As Integer
+        Dim i, k1, k2, Nk As Integer
         Dim TempArrayA, TempArray2, TempArray3, TempArray4, TempArray5 As Object
 
         'Primary sort.

@@ -118,7 +118,7 @@ Partial Module XuSortRank
         Array4(First) = temp_swap4
         Array5(First) = temp_swap5
 
-        Return ((First))
+        Return First
     End Function
     ''' <summary>
     ''' Divides array into two subarrays by swapping elements so all elements
@@ -218,7 +218,7 @@ Partial Module XuSortRank
         Array5(First) = temp_swap5
         Array6(First) = temp_swap6
 
-        Return ((First))
+        Return First
     End Function
     ''' <summary>
     ''' Divides array into two subarrays by swapping elements so all elements

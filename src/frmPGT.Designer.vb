@@ -556,8 +556,6 @@ Partial Class frmPGT
     Friend WithEvents mnuMap As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuMapRegular As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuMapHybrid As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem4 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuMapSatellite As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuBranchWidth As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuBranchWidth1 As System.Windows.Forms.ToolStripMenuItem
