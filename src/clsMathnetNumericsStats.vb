@@ -618,13 +618,12 @@ Friend Class clsMathnetNumericsStats
         Dim initGuessCurr(2) As Double
         Array.Copy(initGuess, initGuessCurr, 3)
         Dim i As Integer
-        ' TA here counts grid steps, not an onset value. Each pass tries TA + 1 points, including
-        ' both ends of the window.
-        Dim TA As Integer = 10
+        ' Each pass tries NumTA + 1 points, including both ends of the window.
+        Dim NumTA As Integer = 10
         Dim RSS As Double
         Dim MinTD As Double = MinTA
         Dim MaxTD As Double = MaxTA
-        Dim TDInc As Double = (MaxTD - MinTD) / TA
+        Dim TDInc As Double = (MaxTD - MinTD) / NumTA
         Dim BestTA As Double
         ' A trial must beat 1e20 to be recorded. If none does, BestTA stays 0, 1e20 is returned
         ' and Param is left as it came.
@@ -647,7 +646,7 @@ Friend Class clsMathnetNumericsStats
         Next
 
         Do
-            For i = 0 To TA
+            For i = 0 To NumTA
                 mTA = MinTD + i * TDInc
 
                 ' Before each trial the SD guess is reset to the trial onset plus 15, negated in
@@ -688,7 +687,7 @@ Friend Class clsMathnetNumericsStats
                     SDGuessSign = -1
                 End If
             End If
-            TDInc = (MaxTD - MinTD) / TA
+            TDInc = (MaxTD - MinTD) / NumTA
 
             If MaxTD - MinTD <= 2 Then
                 Exit Do
@@ -697,11 +696,10 @@ Friend Class clsMathnetNumericsStats
 
         If Param IsNot Nothing AndAlso BestRSS < 1.0E+20 Then
             'output the parameters
-            initGuessCurr = BestRSSPara
             ' Param comes back with four entries: three from the best trial, then BestTA.
             ReDim Param(3)
             For i = 0 To 2
-                Param(i) = initGuessCurr(i)
+                Param(i) = BestRSSPara(i)
             Next
             Param(3) = BestTA
 
@@ -824,11 +822,11 @@ Friend Class clsMathnetNumericsStats
         Array.Copy(InitGuess, InitGuessCurr, 4)
 
         Dim i As Integer
-        Dim TA As Integer = 10
+        Dim NumTA As Integer = 10
         Dim RSS As Double
         Dim MinTD As Double = MinTA
         Dim MaxTD As Double = MaxTA
-        Dim TDInc As Double = (MaxTD - MinTD) / TA
+        Dim TDInc As Double = (MaxTD - MinTD) / NumTA
         Dim BestTA As Double
         Dim BestRSS As Double = 1.0E+20
         ' 1, or 0.5 once the full range is scanned again from a halved SD guess.
@@ -851,7 +849,7 @@ Friend Class clsMathnetNumericsStats
         Next
 
         Do
-            For i = 0 To TA
+            For i = 0 To NumTA
                 mTA = MinTD + i * TDInc
 
                 initGuessVect(2) = SDGuessScale * (mTA + 15)
@@ -890,7 +888,7 @@ Friend Class clsMathnetNumericsStats
                     SDGuessScale = 0.5  'try a different initial guess
                 End If
             End If
-            TDInc = (MaxTD - MinTD) / TA
+            TDInc = (MaxTD - MinTD) / NumTA
 
             If MaxTD - MinTD <= 2 Then
                 Exit Do
@@ -926,11 +924,11 @@ Friend Class clsMathnetNumericsStats
         Dim i As Integer
         Dim InitGuessCurr(2) As Double
         Array.Copy(InitGuess, InitGuessCurr, 3)
-        Dim TA As Integer = 10
+        Dim NumTA As Integer = 10
         Dim CurrRSS As Double
         Dim MinTD As Double = MinTA
         Dim MaxTD As Double = MaxTA
-        Dim TDInc As Double = (MaxTD - MinTD) / TA
+        Dim TDInc As Double = (MaxTD - MinTD) / NumTA
         Dim BestTA As Double
         Dim BestRSS As Double = 1.0E+20
         Dim BestRSSPara() As Double = {}
@@ -949,7 +947,7 @@ Friend Class clsMathnetNumericsStats
         Next
 
         Do
-            For i = 0 To TA
+            For i = 0 To NumTA
                 'try TA
                 mTA = MinTD + i * TDInc
 
@@ -984,7 +982,7 @@ Friend Class clsMathnetNumericsStats
                     MaxTD = MaxTA
                 End If
             End If
-            TDInc = (MaxTD - MinTD) / TA
+            TDInc = (MaxTD - MinTD) / NumTA
 
             If MaxTD - MinTD <= 2 Then
                 Exit Do
@@ -1172,18 +1170,14 @@ Friend Class clsMathnetNumericsStats
     ''' weights 1 this is the ordinary line fit. Weights needs one entry per point.
     ''' </summary>
     Public Function LinearWeightedRSS(xData() As Double, yData() As Double, Weights() As Double) As Double
-        Dim xSample = xData
-        Dim ySample = yData
-        Dim Wt = Weights
-
         ' fit sample to linear regression model: y = op(0) + op(1)*x
-        Dim n = xSample.Length
+        Dim n = xData.Length
         Dim p = 2
         Dim m As Matrix(Of Double) = DenseMatrix.OfColumns(n, p, {Enumerable.Repeat(1.0, xData.Length).ToArray(), xData})
-        Dim v As Vector(Of Double) = DenseVector.OfArray(ySample)
+        Dim v As Vector(Of Double) = DenseVector.OfArray(yData)
 
         'weighting matrix
-        Dim w As Matrix(Of Double) = DenseMatrix.OfDiagonalVector(DenseVector.OfArray(Wt))
+        Dim w As Matrix(Of Double) = DenseMatrix.OfDiagonalVector(DenseVector.OfArray(Weights))
 
         ' W is a dense n × n matrix holding n² doubles, so 10,000 points take about 800 MB.
         Dim left As Matrix(Of Double) = m.TransposeThisAndMultiply(w)
@@ -1195,7 +1189,7 @@ Friend Class clsMathnetNumericsStats
         WtRSS = 0
         For i = 0 To xData.Length - 1
             Diff = yData(i) - (op(0) + op(1) * xData(i))
-            WtRSS += Wt(i) * Diff * Diff
+            WtRSS += Weights(i) * Diff * Diff
         Next
         Return WtRSS
     End Function
@@ -1354,7 +1348,7 @@ Friend Class clsMathnetNumericsStats
 
         ':Output Arguments:
 
-        'p Array of parameter parameters (Constant, Coefficient, Quadratic Coefficient,...)
+        'p Array of parameters (Constant, Coefficient, Quadratic Coefficient,...)
 
         Dim f As Func(Of Double, Double) = Fit.PolynomialFunc(X, Y, Order, DirectRegressionMethod.QR)
         ' This is late-bound: it works only while the delegate's Target exposes a member named
@@ -1445,7 +1439,7 @@ Friend Class clsMathnetNumericsStats
 
         ':Output Arguments:
 
-        'p Array of parameter parameters (Constant, Coefficient, Quadratic Coefficient,...)
+        'p Array of parameters (Constant, Coefficient, Quadratic Coefficient,...)
 
         Dim f As Double() = Fit.PolynomialWeighted(X, Y, Weight, Order)
         ' RegCoef must already hold at least Order + 1 entries, because it is filled, not resized.
@@ -1463,8 +1457,6 @@ Friend Class clsMathnetNumericsStats
         ' similar but as a function:
         Dim f = Fit.CurveFunc(xData, yData, Function(a, x) a * x, -1.0, 0.0000000001, 1000)
 
-        For Each x In Enumerable.Range(-3, 10)
-        Next
     End Sub
 
     Public Sub FitsCurveToBestLine()
@@ -1477,8 +1469,6 @@ Friend Class clsMathnetNumericsStats
         ' similar but as a function:
         Dim f = Fit.CurveFunc(xData, yData, Function(b, a, x) b + a * x, 1.0, -1.0, 0.000000000001, 1000)
 
-        For Each x In Enumerable.Range(-3, 10)
-        Next
     End Sub
     Private Function TD_model_Hyperbolic(parameters As Vector(Of Double), X As Vector(Of Double)) As Vector(Of Double)
 
